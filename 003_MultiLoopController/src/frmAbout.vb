@@ -1,0 +1,10 @@
+Public Class frmAbout
+
+    Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        ' ShowDialog callers see OK once the form closes.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+
+
+End Class
