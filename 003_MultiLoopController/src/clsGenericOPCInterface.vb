@@ -34,7 +34,7 @@ Public Class clsGenericOPCInterface
 
         Try
             ' A4_4_Mod loops and inactive loops read as 0.0, and so does any exception.
-            If Not goLoops(chn, ctl).LoopType = LoopModType.A4_4_Mod And goLoops(chn, ctl).Active Then
+            If Not goLoops(chn, ctl).LoopType = clsB310Loop.LpType.LT_NONE And goLoops(chn, ctl).Active Then
                 Select Case lngDevice
                     Case ItemType.PV
                         ReadValue = CType(goLoops(chn, ctl).CurrValue, Double)
@@ -45,15 +45,15 @@ Public Class clsGenericOPCInterface
                     Case ItemType.OU
                         ReadValue = CType(goLoops(chn, ctl).OutPercent, Double)
                     Case ItemType.MD
-                        ' Mode is sent as text; Cascade reads as "Off" and Ratio as "On".
+                        ' Mode is sent as text.
                         Select Case goLoops(chn, ctl).ControlMode
-                            Case clsB310Loop.ContMode.Auto
+                            Case clsB310Loop.ContMode.CM_AUTO
                                 ReadValue = "Auto"
-                            Case clsB310Loop.ContMode.Manual
+                            Case clsB310Loop.ContMode.CM_MANUAL
                                 ReadValue = "Manual"
-                            Case clsB310Loop.ContMode.Cascade
+                            Case clsB310Loop.ContMode.CM_OFF
                                 ReadValue = "Off"
-                            Case clsB310Loop.ContMode.Ratio
+                            Case clsB310Loop.ContMode.CM_ON
                                 ReadValue = "On"
                             Case Else
                                 ReadValue = ""
@@ -81,7 +81,7 @@ Public Class clsGenericOPCInterface
         If goLoops(chn, ctl) Is Nothing Then Return 0
 
         Try
-            If (Not goLoops(chn, ctl).LoopType = clsB310Loop.LoopModType.A4_4_Mod) And objControlBus(chn).Controllers(0).Active Then
+            If (Not goLoops(chn, ctl).LoopType = clsB310Loop.LpType.LT_NONE) And objControlBus(chn).Controllers(0).Active Then
                 ' &HC0 is OPC Good quality; 0 is Bad, which is also the default returned when an
                 ' exception is caught.
                 GetQuality = &HC0
@@ -104,7 +104,7 @@ Public Class clsGenericOPCInterface
         If chn > 7 Or chn < 0 Then Return False
         If goLoops(chn, ctl) Is Nothing Then Return False
         Try
-            If Not goLoops(chn, ctl).LoopType = LoopModType.A4_4_Mod And goLoops(chn, ctl).Active Then
+            If Not goLoops(chn, ctl).LoopType = clsB310Loop.LpType.LT_NONE And goLoops(chn, ctl).Active Then
                 Select Case lngDevice
                     Case ItemType.SP
                         Try

@@ -50,7 +50,7 @@ Public Class frmAddLoop
 
 
         LpType = goLoops(m_Unit, m_Loop).LoopType
-        If LpType = B310CTRL.clsB310Loop.LpType.ANALOGIO Then
+        If LpType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Then
             ' Checking a type button runs its setup routine at once, while m_EditFlag is still
             ' False. That routine fills the device lists and writes default texts. The stored
             ' values set further down replace those texts.
@@ -58,21 +58,21 @@ Public Class frmAddLoop
             ' This runs after SetupAnalogLoop has filled cmbOutDev, and the selection handler
             ' there has already checked opt5V. Setting the stored output type here is what keeps
             ' it.
-            If goLoops(m_Unit, m_Loop).OutputTypeA = B310CTRL.clsB310Loop.OutType.OT0_5V Then
+            If goLoops(m_Unit, m_Loop).OutputTypeA = B310CTRL.clsB310Loop.OutType.OT_ANALOG_V Then
                 opt5V.Checked = True
             Else
                 opt420.Checked = True
             End If
 
-        ElseIf LpType = B310CTRL.clsB310Loop.LpType.VSPUMP Then
-            If goLoops(m_Unit, m_Loop).OutputTypeA = B310CTRL.clsB310Loop.OutType.OT0_5V Then
+        ElseIf LpType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP Then
+            If goLoops(m_Unit, m_Loop).OutputTypeA = B310CTRL.clsB310Loop.OutType.OT_ANALOG_V Then
                 optVS05.Checked = True
             Else
                 optVS420.Checked = True
             End If
-        ElseIf LpType = B310CTRL.clsB310Loop.LpType.PHCONTROL Then
+        ElseIf LpType = B310CTRL.clsB310Loop.LpType.LT_PH Then
             optPH.Checked = True
-        ElseIf LpType = B310CTRL.clsB310Loop.LpType.DOCONTROL Then
+        ElseIf LpType = B310CTRL.clsB310Loop.LpType.LT_DO Then
             optDO.Checked = True
         End If
 
@@ -215,7 +215,7 @@ Public Class frmAddLoop
                                 Else
                                     cmbInDev.Items.Add("Analog In " & CStr(I + nModOffset))
                                 End If
-                            ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.ANALOGIO AndAlso inpDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
+                            ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG AndAlso inpDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
                                 'This loop is already assigned the input on this module, it is available.
                                 If I < 4 Then
                                     cmbInDev.Items.Add("Analog In " & CStr(I + 1 + nModOffset))
@@ -256,7 +256,7 @@ Public Class frmAddLoop
                             Else
                                 cmbOutDev.Items.Add("Analog Out " & CStr(I + nModOffset) & " (0-5V)")
                             End If
-                        ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.ANALOGIO Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
+                        ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
                             'This loop is already assigned the analog io loop on this module, it is available.
                             If I < 4 Then
                                 cmbOutDev.Items.Add("Analog Out " & CStr(I + 1 + nModOffset))
@@ -315,7 +315,7 @@ Public Class frmAddLoop
                             If outDevs(I).LpAssgn = -1 Then
                                 'Loop is unassigned and can be assigned
                                 cmbOutDev.Items.Add("Analog Out " & I + 1 & " (4-20mA)")
-                            ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.ANALOGIO Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
+                            ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
                                 'This loop is already assigned the VS pump loop on this module, it is available.
                                 cmbOutDev.Items.Add("Analog Out " & I + 1 & " (4-20mA)")
                                 cmbOutDev.SelectedItem = "Analog Out " & I + 1 & " (4-20mA)"
@@ -336,7 +336,7 @@ Public Class frmAddLoop
                             If outDevs(I).LpAssgn = -1 Then
                                 'Loop is unassigned and can be assigned
                                 cmbOutDev.Items.Add("Analog Out " & (I + 8))
-                            ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.ANALOGIO Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
+                            ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
                                 'This loop is already assigned the VS pump loop on this module, it is available.
                                 cmbOutDev.Items.Add("Analog Out " & (I + 8))
                                 cmbOutDev.SelectedItem = "Analog Out " & (I + 8)
@@ -397,7 +397,7 @@ Public Class frmAddLoop
                                     Else
                                         cmbOutDev.Items.Add("Analog Out " & I & " (0-5V)")
                                     End If
-                                ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.ANALOGIO Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
+                                ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
                                     'This loop is already assigned the VS pump loop on this module, it is available.
                                     If I < 4 Then
                                         cmbOutDev.Items.Add("Analog Out " & I + 1)
@@ -427,7 +427,7 @@ Public Class frmAddLoop
                                     Else
                                         cmbOutDev.Items.Add("Analog Out " & I + 7 & " (0-5V)")
                                     End If
-                                ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.ANALOGIO Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
+                                ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
                                     'This loop is already assigned the VS pump loop on this module, it is available.
                                     If I < 4 Then
                                         cmbOutDev.Items.Add("Analog Out " & I + 8)
@@ -444,7 +444,7 @@ Public Class frmAddLoop
                             If outDevs(I).LpAssgn = -1 Then
                                 'Loop is unassigned and can be assigned
                                 cmbOutDev.Items.Add("Analog Out " & I + 7 & " (0-5V)")
-                            ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.ANALOGIO Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
+                            ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
                                 'This loop is already assigned the VS pump loop on this module, it is available.
                                 cmbOutDev.Items.Add("Analog Out " & I + 7 & " (0-5V)")
                                 cmbOutDev.SelectedItem = "Analog Out " & I + 7 & " (0-5V)"
@@ -570,7 +570,7 @@ Public Class frmAddLoop
                         If inputDevs(1).LpAssgn = -1 Then
                             'Loop is unassigned and can be assigned
                             cmbInDev.Items.Add("DO In " & 1)
-                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.DOCONTROL AndAlso inputDevs(1).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
+                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_DO AndAlso inputDevs(1).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
                             'This loop is already assigned the DO input on this module, it is available.
                             cmbInDev.Items.Add("DO In " & 1)
                             cmbInDev.SelectedItem = "DO In " & 1
@@ -586,7 +586,7 @@ Public Class frmAddLoop
                         If inputDevs(1).LpAssgn = -1 Then
                             'Loop is unassigned and can be assigned
                             cmbInDev.Items.Add("DO In " & 2)
-                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.DOCONTROL AndAlso inputDevs(1).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
+                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_DO AndAlso inputDevs(1).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
                             'This loop is already assigned the DO input on this module, it is available.
                             cmbInDev.Items.Add("DO In " & 2)
                             cmbInDev.SelectedItem = "DO In " & 2
@@ -636,7 +636,7 @@ Public Class frmAddLoop
                         If inputDevs(0).LpAssgn = -1 Then
                             'Loop is unassigned and can be assigned
                             cmbInDev.Items.Add("pH In " & 1)
-                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.PHCONTROL AndAlso inputDevs(0).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
+                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_PH AndAlso inputDevs(0).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
                             'This loop is already assigned the pH input on this module, it is available.
                             cmbInDev.Items.Add("pH In " & 1)
                             cmbInDev.SelectedItem = "pH In " & 1
@@ -653,7 +653,7 @@ Public Class frmAddLoop
                         If inputDevs(0).LpAssgn = -1 Then
                             'Loop is unassigned and can be assigned
                             cmbInDev.Items.Add("pH In " & 2)
-                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.PHCONTROL AndAlso inputDevs(0).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
+                        ElseIf goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_PH AndAlso inputDevs(0).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber Then
                             'This loop is already assigned the pH input on this module, it is available.
                             cmbInDev.Items.Add("pH In " & 2)
                             cmbInDev.SelectedItem = "pH In " & 2
@@ -734,7 +734,7 @@ Public Class frmAddLoop
 
             ChangeLoopName(m_Unit, m_Loop, txtLpName.Text, False)
 
-            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.ANALOGIO, False)
+            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.LT_ANALOG, False)
 
             If IsNumeric(VSPumpDev) Then
                 ' Reverses the FillAnalogDevices numbering. Numbers 1-7 belong to module 5 and 8
@@ -754,22 +754,22 @@ Public Class frmAddLoop
                 If modLoopNum >= 3 Then
                     modLoopNum = modLoopNum + 1
 
-                    ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT0_5V, False)
+                    ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_ANALOG_V, False)
                 Else
                     ' Only indexes 0-2 can take either output type, so only they raise the
                     ' warning.
                     Call WarnOutputSetting()
                     If opt5V.Checked Then
-                        ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT0_5V, False)
+                        ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_ANALOG_V, False)
                     Else
-                        ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT4_20mA, False)
+                        ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_ANALOG_I, False)
                     End If
 
                 End If
 
                 ' This loop type leaves slot 1 unused. 255 is the module and device number this
                 ' form writes wherever it leaves a slot empty.
-                ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
+                ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
 
                 ChangeLoopOutputModule(m_Unit, m_Loop, 0, ModNum)
                 ChangeLoopOutputModule(m_Unit, m_Loop, 1, 255)
@@ -780,20 +780,20 @@ Public Class frmAddLoop
                 ' For index 4 and up, opt5V is hidden and checked, so this branch also records
                 ' 0-5V.
                 If opt5V.Checked Then
-                    ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT0_5V, False)
+                    ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT_ANALOG_V, False)
                 Else
-                    ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT4_20mA, False)
+                    ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT_ANALOG_I, False)
                 End If
-                ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
+                ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
 
-                ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.SorActAction.normal)
+                ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.Action.AC_DIRECT)
 
             Else
                 ' No output was chosen, so both slots are cleared.
-                ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
-                ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
-                ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, 255, 0, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
-                ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
+                ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
+                ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
+                ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, 255, 0, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
+                ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
             End If
 
             If IsNumeric(AnDevName) Then
@@ -811,7 +811,7 @@ Public Class frmAddLoop
                     modLoopNum = modLoopNum + 1
                 End If
 
-                ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.Analog, False)
+                ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.IT_ANALOG, False)
                 ChangeLoopInputAssignment(m_Unit, m_Loop, ModNum, modLoopNum, 7, False)
             Else
                 ChangeLoopInputAssignment(m_Unit, m_Loop, 255, 0, 0, False)
@@ -879,33 +879,33 @@ Public Class frmAddLoop
                 ModNum = 5
             End If
 
-            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.VSPUMP, False)
+            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.LT_VSPUMP, False)
 
             If modLoopNum >= 3 Then
                 modLoopNum = modLoopNum + 1
-                ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT0_5V, False)
+                ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_ANALOG_V, False)
             Else
                 Call WarnOutputSetting()
                 If opt5V.Checked Then
-                    ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT0_5V, False)
+                    ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_ANALOG_V, False)
                 Else
-                    ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT4_20mA, False)
+                    ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_ANALOG_I, False)
                 End If
             End If
 
-            ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
+            ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
 
             ChangeLoopOutputModule(m_Unit, m_Loop, 0, ModNum)
             ChangeLoopOutputModule(m_Unit, m_Loop, 1, 255)
             ChangeLoopOutputDevice(m_Unit, m_Loop, 0, modLoopNum)
             ChangeLoopOutputDevice(m_Unit, m_Loop, 1, 255)
-            ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT0_5V, False)
-            ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
-            ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.NONE, False)
+            ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT_ANALOG_V, False)
+            ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
+            ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.IT_NONE, False)
             ChangeLoopInputAssignment(m_Unit, m_Loop, 255, 0, 0, False)
 
 
-            ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.SorActAction.normal)
+            ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.Action.AC_DIRECT)
             ChangeDecimalPlaces(m_Unit, m_Loop, cmbFormat.SelectedIndex)
             ChangeLpEnableCalibration(m_Unit, m_Loop, 0)
 
@@ -944,23 +944,23 @@ Public Class frmAddLoop
                 ModNum = 5
             End If
 
-            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.VSPUMP, False)
+            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.LT_VSPUMP, False)
             ' The type is fixed to 4-20mA, and opt5V and opt420 are not read.
-            ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT4_20mA, False)
-            ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
+            ChangeLoopOutputType(m_Unit, m_Loop, 0, B310CTRL.clsB310Loop.OutType.OT_ANALOG_I, False)
+            ChangeLoopOutputType(m_Unit, m_Loop, 1, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
 
 
             ChangeLoopOutputModule(m_Unit, m_Loop, 0, ModNum)
             ChangeLoopOutputModule(m_Unit, m_Loop, 1, 255)
             ChangeLoopOutputDevice(m_Unit, m_Loop, 0, modLoopNum)
             ChangeLoopOutputDevice(m_Unit, m_Loop, 1, 255)
-            ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT4_20mA, False)
-            ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.NOOUTPUT, False)
+            ChangeLoopOutputAssignment(m_Unit, m_Loop, 0, ModNum, modLoopNum, B310CTRL.clsB310Loop.OutType.OT_ANALOG_I, False)
+            ChangeLoopOutputAssignment(m_Unit, m_Loop, 1, 255, 0, B310CTRL.clsB310Loop.OutType.OT_NONE, False)
 
-            ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.NONE, False)
+            ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.IT_NONE, False)
             ChangeLoopInputAssignment(m_Unit, m_Loop, 255, 0, 0, False)
 
-            ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.SorActAction.normal)
+            ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.Action.AC_DIRECT)
             ChangeLpEnableCalibration(m_Unit, m_Loop, 0)
 
 
@@ -1004,7 +1004,7 @@ Public Class frmAddLoop
                 modLoopNum = 6 'Mod# 6 is Module #2.  This should be fixed so if modules are added, it will pick the correct one.
             End If
 
-            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.PHCONTROL, False)
+            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.LT_PH, False)
 
             ' Input index 0 matches the inputDevs(0) entry offered by SetuppHLoop. DO loops use
             ' index 1 of the same modules.
@@ -1019,7 +1019,7 @@ Public Class frmAddLoop
             ChangeDecimalPlaces(m_Unit, m_Loop, cmbFormat.SelectedIndex)
 
 
-            ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.SorActAction.reverse)
+            ChangeLoopOutputAction(m_Unit, m_Loop, B310CTRL.clsB310Loop.Action.AC_REVERSE)
 
             ' Non-numeric text falls back to the defaults given here. Text that passes IsNumeric
             ' but lies beyond Single range makes CSng throw.
@@ -1098,7 +1098,7 @@ Public Class frmAddLoop
                 modLoopNum = 6
             End If
 
-            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.DOCONTROL, False)
+            ChangeLoopType(m_Unit, m_Loop, B310CTRL.clsB310Loop.LpType.LT_DO, False)
             ' Input index 1 matches the inputDevs(1) entry offered by SetupDOLoop.
             ChangeLoopInputAssignment(m_Unit, m_Loop, modLoopNum, 1, 5, False)
 

@@ -105,6 +105,41 @@ Module Globals
     Public Const GERMAN As String = "German"
     Public Const SPANISH As String = "Spanish"
 
+    Public Const TRACES_PER_UNIT As Integer = 32
+    ''' <summary>
+    ''' No controller has a module in this slot, so probe sensitivities are only stored.
+    ''' </summary>
+    Public Const TEMP_HDW As Integer = 8
+
+    Public Enum HardwareType
+        QUAVOVEX310 = 0
+    End Enum
+
+    Public Enum enUnitType
+        B467 = 3
+        B468 = 4
+    End Enum
+
+    Public Enum HdwModuleTypes
+        AnalogOut = 5
+    End Enum
+
+    Public Enum ModTypes
+        B474 = 8
+        B485 = 9
+        B469 = 10
+        B469_2 = 11
+    End Enum
+
+    Public Class AlmConstants
+        ''' <summary>
+        ''' 16 and above is an alarm; acknowledging it raises the state to 48.
+        ''' </summary>
+        Public Enum AlarmStates
+            chAlarm = 16
+        End Enum
+    End Class
+
     Public Const AFS As String = "AFS"
     Public Const MODBUS As String = "Modbus"
     Public Const CELL As String = "Cell Culture"

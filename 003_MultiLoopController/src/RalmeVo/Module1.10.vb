@@ -212,7 +212,7 @@ Partial Module Module1
                 If sChar = sDelim Then
                     ' Loops already Off are skipped, so their saved resume mode is not replaced by
                     ' Off. A non-numeric entry throws in CInt and ends the walk through the catch.
-                    If Globals.goLoops(iUnit, CInt(sNum)).Active AndAlso Globals.goLoops(iUnit, CInt(sNum)).ControlMode <> clsB310Loop.ContMode.Off Then
+                    If Globals.goLoops(iUnit, CInt(sNum)).Active AndAlso Globals.goLoops(iUnit, CInt(sNum)).ControlMode <> clsB310Loop.ContMode.CM_OFF Then
                         Globals.gAlmResumeMode(iUnit, CInt(sNum)) = Globals.goLoops(iUnit, CInt(sNum)).ControlMode
                         ChangeControlMode(iUnit, CInt(sNum), 0)
                     End If
@@ -429,6 +429,8 @@ Partial Module Module1
         srCfg = New StreamReader(sCfgFile)
         srDef = New StreamReader(sDefFile)
         Dim swTemp As New StreamWriter(sTempFile)
+        ' The config files are CRLF text on every platform; GetString reads up to each CR.
+        swTemp.NewLine = vbCrLf
         sDefLine = srDef.ReadLine
         sCfgLine = srCfg.ReadLine
         ' Each default line is matched against the current config line by its key up to "=", or by
@@ -485,7 +487,7 @@ Partial Module Module1
                 lType = Globals.goLoops(iUnit, iLoop).LoopType
                 ' Only DO and pH loops, main or auxiliary, that are in Auto are switched to mode
                 ' 0. Other modes are left as they are.
-                If (lType = clsB310Loop.LpType.DO Or lType = clsB310Loop.LpType.pH Or lType = clsB310Loop.LpType.AuxDO Or lType = clsB310Loop.LpType.AuxpH) AndAlso Globals.goLoops(iUnit, iLoop).ControlMode = clsB310Loop.ContMode.Auto Then
+                If (lType = clsB310Loop.LpType.LT_DO Or lType = clsB310Loop.LpType.LT_PH Or lType = clsB310Loop.LpType.LT_SSDO Or lType = clsB310Loop.LpType.LT_SSPH) AndAlso Globals.goLoops(iUnit, iLoop).ControlMode = clsB310Loop.ContMode.CM_AUTO Then
                     ChangeControlMode(iUnit, iLoop, 0)
                 End If
             Next

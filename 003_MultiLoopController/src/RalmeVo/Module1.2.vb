@@ -4,8 +4,6 @@ Imports System.Drawing.Drawing2D
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
-Imports B310CTRL.BusyFlag
-Imports RemoteOPCProvider = B310CTRL.clsRemoteOPCProvider
 Imports B310CTRL
 
 Namespace RalmeVo
@@ -47,7 +45,7 @@ Partial Module Module1
             End If
 
             For lActiveCount = 0 To 31
-               goLoops(iUnit, lCount).LoopType = clsB310Loop.LpType.MLLOOP_NONE
+               goLoops(iUnit, lCount).LoopType = clsB310Loop.LpType.LT_NONE
             Next lActiveCount
 
             'read in the controller parameters

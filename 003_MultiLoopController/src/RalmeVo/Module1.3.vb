@@ -8,10 +8,6 @@ Imports B310CTRL
 
 Namespace RalmeVo
 Partial Module Module1
-    ''' <summary>
-    ''' Windows access right that lets a process token's privileges be adjusted.
-    ''' </summary>
-    Public Const TOKEN_ADJUST_PRIVILEGES As Int32 = &H20
 
 
     ''' <summary>
@@ -262,8 +258,8 @@ Partial Module Module1
                         sLine = Mid$(sData, iPos, iIndex - iPos)
                         Exit Do
                     Else
-                        ' A non-empty sLine ends the loop at the check below. So only the first
-                        ' label found is compared, and a mismatch returns "No match".
+                        ' Not this label: the next line is tried, and "No match" is returned
+                        ' only when no label matches.
                         sLine = "No match"
                         'Bump past the next carriage return
                         iPos = iIndex
@@ -272,7 +268,8 @@ Partial Module Module1
                             ' Adds 2 to skip both CR and LF, which assumes CR LF line endings.
                             iPos = iIndex + 2
                         Else
-                            iPos = 1
+                            ' The last label had no line end: the text is done.
+                            Exit Do
                         End If
                     End If
                 Else
@@ -280,7 +277,6 @@ Partial Module Module1
                     ' matched before.
                     Exit Do
                 End If
-                If sLine <> "" Then Exit Do
             Loop
         Catch bad As Exception
             MsgBox(bad.Message & vbCrLf & vbCrLf & bad.StackTrace, _

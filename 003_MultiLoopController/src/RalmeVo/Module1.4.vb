@@ -3,7 +3,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports System.Convert
 Imports System.Drawing.Printing
-Imports PicoClient
 Imports B310CTRL
 Imports B310CTRL.clsQUAVOVEXEventLogger
 Imports Microsoft.Win32
@@ -13,7 +12,6 @@ Partial Module Module1
 
 
 
-    Public Const TOKEN_ADJUST_PRIVILEGES As Int32 = &H20
 
 #Region "   Logic2----------CODE THAT CHANGES LOOP VALUES---------"
 
@@ -378,9 +376,9 @@ Partial Module Module1
             ' this unit with that same type gets the period in memory and in the store, this loop
             ' included, and the single save at the end is skipped. These writes happen even
             ' without hardware.
-            If (goLoops(iUnit, iLoop).LoopType = clsB310Loop.LpType.PID_CARR) Then
+            If (goLoops(iUnit, iLoop).LoopType = clsB310Loop.LpType.LT_GAS) Then
                 For I = 0 To 31
-                    If (goLoops(iUnit, I).LoopType = clsB310Loop.LpType.PID_CARR) Then
+                    If (goLoops(iUnit, I).LoopType = clsB310Loop.LpType.LT_GAS) Then
                         goLoops(iUnit, I).PWMPeriod = CInt(fValue)
                         SaveDBValue(iUnit, I, sCaption, CStr(fValue), True)
 
@@ -389,9 +387,9 @@ Partial Module Module1
                 Exit Sub
             End If
 
-            If (goLoops(iUnit, iLoop).LoopType = clsB310Loop.LpType.PID_PRES) Then
+            If (goLoops(iUnit, iLoop).LoopType = clsB310Loop.LpType.LT_GASOVLY) Then
                 For I = 0 To 31
-                    If (goLoops(iUnit, I).LoopType = clsB310Loop.LpType.PID_PRES) Then
+                    If (goLoops(iUnit, I).LoopType = clsB310Loop.LpType.LT_GASOVLY) Then
                         goLoops(iUnit, I).PWMPeriod = CInt(fValue)
                         SaveDBValue(iUnit, I, sCaption, CStr(fValue), True)
 

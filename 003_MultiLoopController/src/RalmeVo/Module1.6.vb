@@ -1,11 +1,8 @@
 Imports System.IO
 Imports B310CTRL
 Imports B310CTRL.clsB310Loop
-Imports OPCAutomation
 Imports System.Data.OleDb
-Imports RemoteOPCProvider.MyOPC
 Imports System.Runtime.Remoting
-Imports MultiLoopController.B310AliasInterface
 Namespace RalmeVo
 Partial Module Module1
     ''' <summary>

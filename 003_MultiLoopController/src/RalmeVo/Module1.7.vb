@@ -1,7 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports Scripting.FileSystemObject
-Imports Scripting.TextStream
 Imports System.IO
 Namespace RalmeVo
 Partial Module Module1

@@ -1,7 +1,6 @@
 Imports System.IO
 Imports B310CTRL
 Imports B310CTRL.clsB310Loop
-Imports RemoteOPCProvider.cRemoteOPCServer.itemNames
 
 Namespace RalmeVo
 Partial Module Module1
@@ -287,7 +286,7 @@ Partial Module Module1
             ' Analytical loops keep it on the loop object. Other loops write it to the analog
             ' output module's ProbeSensitivity slot for this loop index, and the value is dropped
             ' when that module is absent.
-            If (goLoops(iUnit, iLoop).LoopType = LpType.Analytical) Then
+            If (goLoops(iUnit, iLoop).LoopType = LpType.LT_SSPH) Then
                 goLoops(iUnit, iLoop).Sensitivity = CSng(sText)
             Else
                 Dim iBoard As B310CTRL.clsB310HdwModule = objController(iUnit).HdwModules(HdwModuleTypes.AnalogOut)
@@ -422,7 +421,7 @@ Partial Module Module1
     ''' Rewrites one key's value inside one loop section of the unit's active file, leaving all
     ''' other text unchanged, and passes Flush on to WriteTextFile.
     ''' </summary>
-    Sub SaveDBValue(ByVal iUnit As Integer, ByVal iLoop As Integer, ByVal sSection As String, ByVal sValue As String, ByVal Flush As Boolean)
+    Sub SaveDBValue(ByVal iUnit As Integer, ByVal iLoop As Integer, ByVal sSection As String, ByVal sValue As String, Optional ByVal Flush As Boolean = False)
 
         Dim lStart As Long
         Dim lEnd As Long

@@ -55,6 +55,19 @@ Partial Module Module1
     ''' query the token.
     ''' </summary>
     Public Const TOKEN_ADJUST_PRIVILEGES As Integer = 32
+
+    <StructLayout(LayoutKind.Sequential)>
+    Public Structure LUID
+        Public LowPart As Integer
+        Public HighPart As Integer
+    End Structure
+
+    <StructLayout(LayoutKind.Sequential)>
+    Public Structure TOKEN_PRIVILEGES
+        Public PrivilegeCount As Integer
+        Public theLuid As LUID
+        Public Attributes As Integer
+    End Structure
     Public Const TOKEN_QUERY As Integer = 8
     Public Const SE_PRIVILEGE_ENABLED As Integer = 2
     Public Const SW_SHOWNORMAL As Integer = 1

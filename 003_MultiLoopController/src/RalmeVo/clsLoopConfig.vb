@@ -1184,7 +1184,7 @@ Public Class clsLoopConfig
       ' display limits, calibration flag, input offset, NormConst, setpoint limits, ZeroStandard
       ' and CalSpanGain. A new branch must set all of them too, or they stay at the .NET defaults
       ' of 0 and Nothing.
-      Case LpType.PseudoPH        '  LT_PseudoPH = 11,
+      Case LpType.LT_AUXANALOG        '  LT_PseudoPH = 11,
         ' Input and output types
         mInputType = 7
         mOutputTypeA = 3
@@ -1230,7 +1230,7 @@ Public Class clsLoopConfig
         ' at the top of the 0..100 display range.
         mCalSpanGain = 0.0015259 'Calibration span gain defaults to 1/655.35
 
-      Case LpType.Ph              '  LT_Ph = 3,
+      Case LpType.LT_PH              '  LT_Ph = 3,
         ' Input and output types
         mInputType = 4
         mOutputTypeA = 0
@@ -1264,7 +1264,7 @@ Public Class clsLoopConfig
         ' of that range.
         mCalSpanGain = -0.00175 'Calibration span gain defaults to -14/8000
 
-      Case LpType.DO         '  LT_DO = 4
+      Case LpType.LT_DO         '  LT_DO = 4
         ' Input and output types
         mInputType = 5
         mOutputTypeA = 0
@@ -1391,7 +1391,7 @@ Public Class clsLoopConfig
     LoopString = LoopString & "InputType=" & mInputType & vbCrLf
     ' For Serial loops the LoopType key carries the serial configuration file name instead of the
     ' numeric type. Any reader of this key must accept both forms.
-    If mLoopType = clsB310Loop.LpType.Serial Then
+    If mLoopType = clsB310Loop.LpType.LT_SERIAL Then
       ' If SerialConfigFile was never set, this writes "LoopType=" with an empty value.
       LoopString = LoopString & "LoopType=" & msSerCfgFile & vbCrLf
     Else

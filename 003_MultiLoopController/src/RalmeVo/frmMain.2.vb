@@ -1,12 +1,12 @@
-Imports MultiLoopController.B310CTRL
-Imports MultiLoopController.B310CTRL.clsQUAVOVEXEventLogger
-Imports MultiLoopController.B310CTRL.clsB310Loop
-Imports MultiLoopController.B310CTRL.clsQUAVOVEXEventLogger.LogType
-Imports MultiLoopController.B310CTRL.clsQUAVOVEXEventLogger.LogTargets
-Imports MultiLoopController.B310CTRL.clsB310HdwModule.ModIDType
-Imports MultiLoopController.B310CTRL.clsB310HdwModule.IOType
-Imports MultiLoopController.B310CTRL.clsB310Loop.ContMode
-Imports MultiLoopController.B310CTRL.clsB310HdwModule
+Imports B310CTRL
+Imports B310CTRL.clsQUAVOVEXEventLogger
+Imports B310CTRL.clsB310Loop
+Imports B310CTRL.clsQUAVOVEXEventLogger.LogType
+Imports B310CTRL.clsQUAVOVEXEventLogger.LogTargets
+Imports B310CTRL.clsB310HdwModule.ModIDType
+Imports B310CTRL.clsB310HdwModule.IOType
+Imports B310CTRL.clsB310Loop.ContMode
+Imports B310CTRL.clsB310HdwModule
 
 Namespace RalmeVo
 Partial Public Class frmMain
@@ -96,8 +96,8 @@ Partial Public Class frmMain
             For ctrlnum = 0 To 7
                 For lpnum = 0 To 31
                     If goLoops(ctrlnum, lpnum) IsNot Nothing Then
-                        If goLoops(ctrlnum, lpnum).ControlMode <> B310CTRL.clsB310Loop.ContMode.Off Then
-                            SaveDBValue(ctrlnum, lpnum, "ControlMode", ContMode.Off, True)
+                        If goLoops(ctrlnum, lpnum).ControlMode <> B310CTRL.clsB310Loop.ContMode.CM_OFF Then
+                            SaveDBValue(ctrlnum, lpnum, "ControlMode", ContMode.CM_OFF, True)
 
                         End If
                     End If
@@ -469,13 +469,13 @@ Partial Public Class frmMain
     Private Function ControlModeToString(ByVal Mode As ContMode) As String
 
         Select Case Mode
-            Case ContMode.Auto
+            Case ContMode.CM_AUTO
                 Return "Auto"
-            Case ContMode.Manual
+            Case ContMode.CM_MANUAL
                 Return "Manual"
-            Case ContMode.Off
+            Case ContMode.CM_OFF
                 Return "Off"
-            Case ContMode.PSOn
+            Case ContMode.CM_ON
                 Return "On"
             Case Else
                 Return ""

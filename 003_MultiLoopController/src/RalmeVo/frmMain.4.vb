@@ -177,7 +177,7 @@ Partial Public Class frmMain
                 ' Unit 0 belongs to grdData1.
                 ClickUnitNum = 0
                 ' Calibration is disabled for loops whose input is Use_Specified.
-                If goLoops(0, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.Use_Specified Then
+                If goLoops(0, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -198,7 +198,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData2.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 1
-                If goLoops(1, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.Use_Specified Then
+                If goLoops(1, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -216,7 +216,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData3.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 2
-                If goLoops(2, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.Use_Specified Then
+                If goLoops(2, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -234,7 +234,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData4.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 3
-                If goLoops(3, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.Use_Specified Then
+                If goLoops(3, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True

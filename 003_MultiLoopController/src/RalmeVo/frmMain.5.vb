@@ -12,8 +12,8 @@ Partial Public Class frmMain
             Dim RowNum As Integer
             Dim LpName As String
             Dim LpIdx As Integer
-            Dim frmSing As MultiLoopController.RalmeVo.frmGauge
-            Dim frmAdd As MultiLoopController.RalmeVo.frmAddLoop
+            Dim frmSing As MultiLoopController.frmGauge
+            Dim frmAdd As MultiLoopController.frmAddLoop
             RowNum = e.RowIndex
             ' The header row reports RowIndex -1, so it is rejected here along with any index past
             ' the last row.
@@ -26,7 +26,7 @@ Partial Public Class frmMain
                 ' Each unit holds 32 loops (0 to 31). A negative result means the name was not
                 ' found and the click is ignored.
                 If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
-                frmSing = New MultiLoopController.RalmeVo.frmGauge 'instantiates the next form
+                frmSing = New MultiLoopController.frmGauge 'instantiates the next form
                 frmSing.UnitNum = 5
                 frmSing.LpIndex = LpIdx
                 frmSing.lblLoopName.Text = LpName
@@ -62,15 +62,15 @@ Partial Public Class frmMain
             Dim RowNum As Integer
             Dim LpName As String
             Dim LpIdx As Integer
-            Dim frmSing As MultiLoopController.RalmeVo.frmGauge
-            Dim frmAdd As MultiLoopController.RalmeVo.frmAddLoop
+            Dim frmSing As MultiLoopController.frmGauge
+            Dim frmAdd As MultiLoopController.frmAddLoop
             RowNum = e.RowIndex
             If RowNum < 0 Or RowNum >= grdData7.Rows.Count Then Exit Sub
             LpName = CStr(grdData7.Rows(RowNum).Cells("U7LpName").Value)
             If LpName <> "" Then
                 LpIdx = GetLpIndexFromName(LpName, 6)
                 If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
-                frmSing = New MultiLoopController.RalmeVo.frmGauge 'instantiates the next form
+                frmSing = New MultiLoopController.frmGauge 'instantiates the next form
                 frmSing.UnitNum = 6
                 frmSing.LpIndex = LpIdx
                 frmSing.lblLoopName.Text = LpName
@@ -99,15 +99,15 @@ Partial Public Class frmMain
             Dim RowNum As Integer
             Dim LpName As String
             Dim LpIdx As Integer
-            Dim frmSing As MultiLoopController.RalmeVo.frmGauge
-            Dim frmAdd As MultiLoopController.RalmeVo.frmAddLoop
+            Dim frmSing As MultiLoopController.frmGauge
+            Dim frmAdd As MultiLoopController.frmAddLoop
             RowNum = e.RowIndex
             If RowNum < 0 Or RowNum >= grdData8.Rows.Count Then Exit Sub
             LpName = CStr(grdData8.Rows(RowNum).Cells("U8LpName").Value)
             If LpName <> "" Then
                 LpIdx = GetLpIndexFromName(LpName, 7)
                 If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
-                frmSing = New MultiLoopController.RalmeVo.frmGauge 'instantiates the next form
+                frmSing = New MultiLoopController.frmGauge 'instantiates the next form
                 frmSing.UnitNum = 7
                 frmSing.LpIndex = LpIdx
                 frmSing.lblLoopName.Text = LpName
@@ -141,7 +141,7 @@ Partial Public Class frmMain
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 4
                 ' Calibration is offered only for loops whose input type is in use.
-                If goLoops(4, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.NotUsed Then
+                If goLoops(4, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -158,7 +158,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData6.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 5
-                If goLoops(5, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.NotUsed Then
+                If goLoops(5, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -172,7 +172,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData7.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 6
-                If goLoops(6, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.NotUsed Then
+                If goLoops(6, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -186,7 +186,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData8.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 7
-                If goLoops(7, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.NotUsed Then
+                If goLoops(7, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
