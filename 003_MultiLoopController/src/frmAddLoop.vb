@@ -2,8 +2,9 @@ Imports MultiLoopController.RalmeVo
 
 ''' <summary>
 ''' Dialog for the loop slot goLoops(UnitNum, LoopNum). Set both properties before the form is first
-''' shown, because Load indexes goLoops with them. Every exit uses Hide, so the instance stays alive
-''' and Load runs only on its first Show.
+''' shown, because Load indexes goLoops with them. Every exit closes the dialog; a form shown with
+''' ShowDialog is hidden, not disposed, so the instance stays alive and Load runs only on its first
+''' Show.
 ''' </summary>
 Public Class frmAddLoop
     Private m_Loop As Integer
@@ -483,7 +484,7 @@ Public Class frmAddLoop
                 Me.Refresh()  'Hides message box
                 RemoveLoop(m_Unit, m_Loop, True)
                 m_Loop = -1  'To prevent double clicks.
-                Me.Hide()
+                Me.Close()
             End If
         End If
     End Sub
@@ -1168,7 +1169,7 @@ Public Class frmAddLoop
             End If
         End If
 
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ''' <summary>
@@ -1198,7 +1199,7 @@ Public Class frmAddLoop
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub cmbInDev_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbInDev.SelectedIndexChanged

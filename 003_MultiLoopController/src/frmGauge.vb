@@ -62,9 +62,9 @@ Public Class frmGauge
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         Timer1.Enabled = False
-        ' Hidden rather than closed, so the same instance can be shown again. The timer is stopped
-        ' first so no refresh runs while hidden.
-        Me.Hide()
+        ' Closing a dialog shown with ShowDialog only hides it, so the same instance can be shown
+        ' again. The timer is stopped first so no refresh runs while hidden.
+        Me.Close()
     End Sub
 
     Private Sub btnConfig_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConfig.Click
@@ -79,7 +79,7 @@ Public Class frmGauge
 
         ' A LoopNum of -1 after the dialog hides this screen without reloading it.
         If LoopNumForm.LoopNum = -1 Then
-            Me.Hide()
+            Me.Close()
             Exit Sub
         End If
         ' Reloads the input and output types and the mode list, since the configuration may have

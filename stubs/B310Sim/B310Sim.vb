@@ -1,9 +1,10 @@
 ' STAND-IN for the B310 I/O hardware (a device, not rebuilt). Serves each given COM port on TCP
 ' 127.0.0.1, port (B310_SIM_PORT or 47300) + n, where stubs/SerialPort.vb connects. One controller
-' (number 0) per port with modules 0-7 (module ID = slot * 16, firmware 2.0); config blocks are kept
-' in memory. Raw input counts come from a text file re-read on every poll, lines
-' "COMn module device count"; the latest output image per pin goes to another text file, lines
-' "COMn module pin type value period". The message format is the one described at the top of
+' (number 0) per port with modules 0-7 (module ID = slot * 16, plus 1 for slot 7, the 0-5 V analog
+' module #2: a low nibble of 0 marks an I/O module; firmware 2.0); config blocks are kept in memory.
+' Raw input counts come from a text file re-read on every poll, lines "COMn module device count";
+' the latest output image per pin goes to another text file, lines "COMn module pin type value
+' period". The message format is the one described at the top of
 ' 001_B310CTRL/src/clsB310ControlBus.vb.
 '   usage: B310Sim.exe [--in INPUTFILE] [--out OUTPUTFILE] PORT [PORT ...]
 '   (defaults b310sim_inputs.txt and b310sim_outputs.txt in the working folder)
@@ -105,7 +106,7 @@ Public Class SimPort
             Case "P"
                 If n < 0 Or n > 7 Then Return "N 0 " & n
                 WriteOutputs(n, f)
-                Return "R 0 " & n & " " & (n * 16) & " 2.0 " & String.Join(" ", ReadInputs(n))
+                Return "R 0 " & n & " " & (n * 16 + If(n = 7, 1, 0)) & " 2.0 " & String.Join(" ", ReadInputs(n))
             Case "C"
                 If n < 0 Or n > 62 Then Return "N 0 " & n
                 Return ("D 0 " & n & " " & mBlocks(n)).TrimEnd()

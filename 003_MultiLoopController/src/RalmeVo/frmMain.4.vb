@@ -171,13 +171,13 @@ Partial Public Class frmMain
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' The last row of the grid is excluded, so right-clicking it shows no menu.
             If e.RowIndex < grdData1.RowCount - 1 And e.RowIndex >= 0 Then
-                ' The row index is used directly as the loop index into goLoops, with no name
-                ' lookup. It is kept in a form field, so it outlives this handler.
+                ' The row index is kept in a form field, so it outlives this handler. The grid
+                ' lists only active loops, so the loop itself is found by the row's name.
                 ClickLpNum = e.RowIndex
                 ' Unit 0 belongs to grdData1.
                 ClickUnitNum = 0
-                ' Calibration is disabled for loops whose input is Use_Specified.
-                If goLoops(0, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                ' Calibration is disabled for loops with no input (IT_NONE).
+                If goLoops(0, GetLpIndexFromName(grdData1.Rows(ClickLpNum).Cells("U1LpName").Value, 0)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -198,7 +198,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData2.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 1
-                If goLoops(1, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                If goLoops(1, GetLpIndexFromName(grdData2.Rows(ClickLpNum).Cells("U2LpName").Value, 1)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -216,7 +216,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData3.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 2
-                If goLoops(2, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                If goLoops(2, GetLpIndexFromName(grdData3.Rows(ClickLpNum).Cells("U3LpName").Value, 2)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -234,7 +234,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData4.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 3
-                If goLoops(3, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                If goLoops(3, GetLpIndexFromName(grdData4.Rows(ClickLpNum).Cells("U4LpName").Value, 3)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True

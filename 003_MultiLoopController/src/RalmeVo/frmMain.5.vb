@@ -131,8 +131,8 @@ Partial Public Class frmMain
         End Try
     End Sub
     ''' <summary>
-    ''' Right-click menu for unit 4. The row index doubles as the loop index into goLoops, so grid
-    ''' rows must stay in loop order.
+    ''' Right-click menu for unit 4. The grid lists only active loops, so the clicked row's loop is
+    ''' found by its name.
     ''' </summary>
     Private Sub grdData5_CellMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles grdData5.CellMouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
@@ -141,7 +141,7 @@ Partial Public Class frmMain
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 4
                 ' Calibration is offered only for loops whose input type is in use.
-                If goLoops(4, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                If goLoops(4, GetLpIndexFromName(grdData5.Rows(ClickLpNum).Cells("U5LpName").Value, 4)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -158,7 +158,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData6.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 5
-                If goLoops(5, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                If goLoops(5, GetLpIndexFromName(grdData6.Rows(ClickLpNum).Cells("U6LpName").Value, 5)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -172,7 +172,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData7.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 6
-                If goLoops(6, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                If goLoops(6, GetLpIndexFromName(grdData7.Rows(ClickLpNum).Cells("U7LpName").Value, 6)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
@@ -186,7 +186,7 @@ Partial Public Class frmMain
             If e.RowIndex < grdData8.RowCount - 1 And e.RowIndex >= 0 Then
                 ClickLpNum = e.RowIndex
                 ClickUnitNum = 7
-                If goLoops(7, ClickLpNum).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
+                If goLoops(7, GetLpIndexFromName(grdData8.Rows(ClickLpNum).Cells("U8LpName").Value, 7)).InputType = B310CTRL.clsB310Loop.InType.IT_NONE Then
                     mnuCal.Enabled = False
                 Else
                     mnuCal.Enabled = True
