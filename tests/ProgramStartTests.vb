@@ -4,14 +4,14 @@ Imports MultiLoopController.RalmeVo
 Imports Xunit
 
 ''' <summary>
-''' The program's start path: the main settings, the unit file and its loops, read the way
-''' frmMain.New reads them, from a folder laid out like the program's own.
+''' A folder laid out like the program's own (Locked\ data files, Active\ settings) that the
+''' program's globals point at, for the tests that run the program's modules.
 ''' </summary>
-Public Class ProgramStartTests
+Public MustInherit Class ProgramFolder
     Implements IDisposable
 
-    Private ReadOnly msDir As String = Path.Combine(Path.GetTempPath(), "mlctest" & Guid.NewGuid().ToString("N"))
-    Private moBus As clsB310ControlBus
+    Protected ReadOnly msDir As String = Path.Combine(Path.GetTempPath(), "mlctest" & Guid.NewGuid().ToString("N"))
+    Protected moBus As clsB310ControlBus
 
     Public Sub New()
         Dim sBin As String = AppDomain.CurrentDomain.BaseDirectory
@@ -26,9 +26,24 @@ Public Class ProgramStartTests
         gsDefFile = AppPath & "Locked\EmptyCONTROL.DEF"
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         If moBus IsNot Nothing Then moBus.Dispose()
         Directory.Delete(msDir, True)
+    End Sub
+
+    ''' <summary>Unit 0 on a bus of the given port, its loops in goLoops and loaded from its file, as
+    ''' frmMain.New joins them.</summary>
+    Protected Sub StartUnit0(ByVal Port As Integer)
+        FillUnitIni(0)
+        moBus = New clsB310ControlBus(Port, 38400)
+        moBus.StartComm()
+        objController(0) = moBus.Controllers(0)
+        For i = 0 To 31
+            goLoops(0, i) = objController(0).Loops(i)
+        Next
+        For i = 0 To 31
+            SendFileDBtoDLL(0, i)
+        Next
     End Sub
 
     ''' <summary>Sets keys of one section of a CRLF settings file, as a person editing it would.</summary>
@@ -45,6 +60,15 @@ Public Class ProgramStartTests
         File.WriteAllText(sFile, String.Join(vbCrLf, lines))
     End Sub
 
+End Class
+
+''' <summary>
+''' The program's start path: the main settings, the unit file and its loops, read the way
+''' frmMain.New reads them.
+''' </summary>
+Public Class ProgramStartTests
+    Inherits ProgramFolder
+
     <Fact>
     Public Sub StartReadsSettingsUnitFileAndLoops()
         File.Copy(AppPath & "Locked\NBSCTL.DEF", AppPath & "Active\NBSCTL.CFG")
@@ -59,17 +83,10 @@ Public Class ProgramStartTests
         EditSection(sCfg, "[02]", "Loopname", "Temp", "Active", "1", "LoopType", "0", "Setpoint", "37",
                     "InputModule", "5", "InputDevice", "1", "InputType", "7",
                     "OutputModuleA", "5", "OutputADevice", "2", "OutputTypeA", "4", "Units", "degC")
-        FillUnitIni(0)
+        StartUnit0(29)
         Assert.Equal("Bench", UnitIni(0).UnitName)
         Assert.Equal(45, UnitIni(0).GasMixCycleTime)
         Assert.Equal(2.5!, UnitIni(0).TMFCCalGain(2))
-
-        moBus = New clsB310ControlBus(29, 38400)
-        objController(0) = moBus.Controllers(0)
-        For i = 0 To 31
-            goLoops(0, i) = objController(0).Loops(i)
-        Next
-        SendFileDBtoDLL(0, 2)
         Dim lp = goLoops(0, 2)
         Assert.Equal("Temp", lp.LpName)
         Assert.True(lp.Active)

@@ -110,7 +110,12 @@ Partial Public Class clsB310Loop
         Dim fValue As Single
         Try
             oModule = moController.HdwModules(Me.miInpModule)
-            If oModule Is Nothing Then Exit Sub
+            If oModule Is Nothing Then
+                ' A loop without an input module, such as a pump, reads 0.
+                Me.mfCurrVal = 0
+                Me.mfFilterValue = 0
+                Exit Sub
+            End If
             Me.miRawInput = oModule.RawInput(Me.miInpDev)
             If Me.meLpType = LpType.LT_ANALOG Then
                 fValue = Me.mfCalZero + (Me.miRawInput - Me.miInputOffset) * Me.mfCalGain * Me.mfOnMdScale
