@@ -257,6 +257,7 @@ Partial Public Class frmMain
             If CPort IsNot Nothing AndAlso CPort <> "" Then
                 ' The port is written to the registry before the connection is tried.
                 rs.SetValue("Unit" & NewIndex & " Comm Port", CPort) 'write new port
+                CommPort(NewIndex) = CPort
                 If objControlBus(NewIndex) IsNot Nothing Then objControlBus(NewIndex).Dispose() 'in case there is a partially defined instance
                 Dim tcount As Integer = 0
                 Dim cflag As Boolean = False
@@ -354,6 +355,7 @@ Partial Public Class frmMain
             strVal = "Unit" & UnitNum & " Comm Port"
             ' The value is set to "none" rather than deleted, so the slot keeps a registry entry.
             rs.SetValue(strVal, "none")
+            CommPort(UnitNum) = "none"
             For i = 0 To 31 'remove items from OPC
                 RemoveLoopOPCItems(UnitNum, i)
             Next i
@@ -459,6 +461,7 @@ Partial Public Class frmMain
                 rs = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RegPath)
                 PName = "Unit" & UnitNum & " Comm Port"
                 rs.SetValue(PName, frmAdd.Port) 'write new port
+                CommPort(UnitNum) = frmAdd.Port
                 If objController(UnitNum) IsNot Nothing Then
                     objController(UnitNum) = Nothing
                 End If
