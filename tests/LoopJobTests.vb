@@ -129,4 +129,50 @@ Public Class LoopJobTests
         Assert.Equal("-1", GetDBValue(0, 3, "LoopType"))
     End Sub
 
+    <Fact>
+    Public Sub AlarmStatesFollowTheLimitsAndClear()
+        AddAnalogLoop()
+        ChangeLoopType(0, 3, clsB310Loop.LpType.LT_TEMP, False)
+        ChangeSetPoint(0, 3, 30)
+        ChangeAlarmABSHighLimit(0, 3, 35)
+        ChangeAlarmABSLowLimit(0, 3, 10)
+        ChangeAlarmABSEnable(0, 3, 1)
+        ChangeAlarmABSAudible(0, 3, 1)
+        ChangeAlarmDEVHighLimit(0, 3, 5)
+        ChangeAlarmDEVLowLimit(0, 3, 5)
+        ChangeAlarmDEVEnable(0, 3, 1)
+        Const ALARM As Integer = AlmConstants.AlarmStates.chAlarm
+
+        SetRawInput(40)
+        Assert.True(WaitFor(Function() goLoops(0, 3).CurrValue = 40))
+        EvaluateAlarms()
+        Assert.Equal(ALARM, gAlmActive(0, 3).ABHiState)
+        Assert.Equal(ALARM, gAlmActive(0, 3).DvHiState)
+        Assert.Equal(0, gAlmActive(0, 3).ABLoState + gAlmActive(0, 3).DvLoState + gAlmActive(0, 3).CommState)
+        Assert.True(gAlmActive(0, 3).AudAlarm)
+        ' An acknowledged alarm keeps its state while the condition lasts.
+        gAlmActive(0, 3).ABHiState = 48
+        EvaluateAlarms()
+        Assert.Equal(48, gAlmActive(0, 3).ABHiState)
+
+        SetRawInput(5)
+        Assert.True(WaitFor(Function() goLoops(0, 3).CurrValue = 5))
+        EvaluateAlarms()
+        Assert.Equal(0, gAlmActive(0, 3).ABHiState + gAlmActive(0, 3).DvHiState)
+        Assert.Equal(ALARM, gAlmActive(0, 3).ABLoState)
+        Assert.Equal(ALARM, gAlmActive(0, 3).DvLoState)
+
+        SetRawInput(30)
+        Assert.True(WaitFor(Function() goLoops(0, 3).CurrValue = 30))
+        EvaluateAlarms()
+        Assert.Equal(0, gAlmActive(0, 3).ABLoState + gAlmActive(0, 3).DvLoState)
+        Assert.False(gAlmActive(0, 3).AudAlarm)
+
+        moSim.Stop()
+        Assert.True(WaitFor(Function() Not objController(0).Active))
+        EvaluateAlarms()
+        Assert.Equal(ALARM, gAlmActive(0, 3).CommState)
+        Assert.Equal(0, gAlmActive(0, 4).CommState)
+    End Sub
+
 End Class

@@ -109,6 +109,59 @@ Partial Module Module1
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Sets the alarm states that the status bar rotates through, for every active loop of units 0
+    ''' to 3 that have a controller: PV above ABSHighLimit or below ABSLowLimit when ABSEnable, PV
+    ''' more than DEVHighLimit above or DEVLowLimit below the setpoint when DEVEnable, and
+    ''' communication lost while the controller is not active. A new condition raises its state to
+    ''' chAlarm, an acknowledged one keeps its state, and an ended one clears it to 0. AudAlarm
+    ''' follows the audible flag of an ABS or DEV condition.
+    ''' </summary>
+    Public Sub EvaluateAlarms()
+        Dim iUnit As Integer
+        Dim iLoop As Integer
+        Dim oLoop As clsB310Loop
+        Dim fPV As Double
+        Dim fDev As Double
+        Dim bAbs As Boolean
+        Dim bDev As Boolean
+        Try
+            For iUnit = 0 To 3
+                If Not Globals.objController(iUnit) Is Nothing Then
+                    For iLoop = 0 To 31
+                        oLoop = Globals.goLoops(iUnit, iLoop)
+                        If oLoop Is Nothing OrElse Not oLoop.Active Then
+                            Globals.gAlmActive(iUnit, iLoop) = New AlarmStatus
+                        Else
+                            fPV = oLoop.CurrValue
+                            fDev = fPV - oLoop.SetPoint
+                            With Globals.gAlmActive(iUnit, iLoop)
+                                .ABHiState = NextAlarmState(.ABHiState, oLoop.ABSEnable And fPV > oLoop.ABSHighLimit)
+                                .ABLoState = NextAlarmState(.ABLoState, oLoop.ABSEnable And fPV < oLoop.ABSLowLimit)
+                                .DvHiState = NextAlarmState(.DvHiState, oLoop.DEVEnable And fDev > oLoop.DEVHighLimit)
+                                .DvLoState = NextAlarmState(.DvLoState, oLoop.DEVEnable And fDev < -oLoop.DEVLowLimit)
+                                .CommState = NextAlarmState(.CommState, Not Globals.objController(iUnit).Active)
+                                bAbs = .ABHiState <> 0 Or .ABLoState <> 0
+                                bDev = .DvHiState <> 0 Or .DvLoState <> 0
+                                .AudAlarm = (bAbs And oLoop.ABSAudible) Or (bDev And oLoop.DEVAudible)
+                            End With
+                        End If
+                    Next
+                End If
+            Next
+        Catch ex As Exception
+            If Not Globals.EvLogger Is Nothing Then
+                Globals.EvLogger.LogEvent(clsQUAVOVEXEventLogger.LogType.Error, clsQUAVOVEXEventLogger.LogTargets.EventLog, ex.Message & ex.StackTrace)
+            End If
+        End Try
+    End Sub
+
+    Private Function NextAlarmState(ByVal iState As Integer, ByVal bCondition As Boolean) As Integer
+        If Not bCondition Then Return 0
+        If iState = 0 Then Return AlmConstants.AlarmStates.chAlarm
+        Return iState
+    End Function
+
     Public Sub ChangeAlmShutDown(ByVal iUnit As Integer, ByVal iLoop As Integer, ByVal sValue As String)
         Try
             Dim sKey As String = "ShutDown"

@@ -251,6 +251,7 @@ Partial Public Class frmMain
         Dim VarNum As Integer = 0
         Try
             UpdateControllerStatus()
+            EvaluateAlarms()
 
             unitcnt = 0
             ' The audible alarm is checked only on every 3rd call, so the sound is restarted at

@@ -245,6 +245,9 @@ Partial Public Class frmMain
             System.Threading.Thread.Sleep(3000)
             For MyUnitNum As Integer = 0 To 7
                 If Not (objControlBus(MyUnitNum) Is Nothing) Then
+                    ' As in UpdateControllerStatus, an active controller means the hardware is
+                    ' there, so the settings below reach the loops.
+                    If objController(MyUnitNum).Active Then bHasHdw = True
                     ' Each unit exposes 32 loops, indexed 0 to 31.
                     For LoopNum As Integer = 0 To 31
                         goLoops(MyUnitNum, LoopNum) = objController(MyUnitNum).Loops(LoopNum)
