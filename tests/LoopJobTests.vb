@@ -175,4 +175,30 @@ Public Class LoopJobTests
         Assert.Equal(0, gAlmActive(0, 4).CommState)
     End Sub
 
+    <Fact>
+    Public Sub RemoteItemsReadTheLoopAndWriteOnlyItsSetpoint()
+        AddAnalogLoop()
+        ChangeControlMode(0, 3, clsB310Loop.ContMode.CM_MANUAL)
+        ChangeSetPoint(0, 3, 25)
+        Dim devIF As New MultiLoopController.clsGenericOPCInterface
+        ' Handles as AddLoopOPCItems makes them: item type * 256 + loop * 8 + unit.
+        Const LOOP3 As Integer = 3 * 8
+        Assert.Equal(CDbl(goLoops(0, 3).CurrValue), devIF.ReadValue(256 + LOOP3))
+        Assert.Equal(25.0, devIF.ReadValue(512 + LOOP3))
+        Assert.True(WaitFor(Function() CDbl(devIF.ReadValue(768 + LOOP3)) = 25.0))
+        Assert.Equal("Manual", devIF.ReadValue(1024 + LOOP3))
+        Assert.Equal("L/min", devIF.ReadValue(1280 + LOOP3))
+        Assert.Equal(192S, devIF.GetQuality(512 + LOOP3))
+
+        Assert.True(devIF.WriteValue(512 + LOOP3, 40.0))
+        Assert.Equal(40.0!, goLoops(0, 3).SetPoint)
+        Assert.Equal("40", GetDBValue(0, 3, "Setpoint"))
+        Assert.False(devIF.WriteValue(256 + LOOP3, 5.0))
+        Assert.Equal(0.0, devIF.ReadValue(256 + 4 * 8))
+
+        moSim.Stop()
+        Assert.True(WaitFor(Function() Not objController(0).Active))
+        Assert.Equal(0S, devIF.GetQuality(512 + LOOP3))
+    End Sub
+
 End Class

@@ -37,6 +37,7 @@ Public MustInherit Class ProgramFolder
         FillUnitIni(0)
         moBus = New clsB310ControlBus(Port, 38400)
         moBus.StartComm()
+        objControlBus(0) = moBus
         objController(0) = moBus.Controllers(0)
         For i = 0 To 31
             goLoops(0, i) = objController(0).Loops(i)
