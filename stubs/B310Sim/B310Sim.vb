@@ -33,7 +33,7 @@ Public Class SimPort
         msOutFile = OutFile
     End Sub
 
-    Public Shared Function TcpPort(ByVal ComPort As Integer) As Integer
+    Private Shared Function TcpPort(ByVal ComPort As Integer) As Integer
         Dim sBase As String = Environment.GetEnvironmentVariable("B310_SIM_PORT")
         If String.IsNullOrEmpty(sBase) Then Return 47300 + ComPort
         Return CInt(sBase) + ComPort
@@ -98,7 +98,7 @@ Public Class SimPort
         c.Close()
     End Sub
 
-    Public Function Answer(ByVal Request As String) As String
+    Private Function Answer(ByVal Request As String) As String
         Dim f() As String = Request.Split(" "c)
         If f.Length < 3 OrElse f(1) <> "0" Then Return "N " & If(f.Length > 2, f(1) & " " & f(2), "")
         Dim n As Integer = CInt(f(2))
