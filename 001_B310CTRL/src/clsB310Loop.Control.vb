@@ -28,39 +28,29 @@ Partial Public Class clsB310Loop
     End Function
 
     Public Function AssignOutputDevA(ByVal ModNum As Integer, ByVal DevNum As Integer, ByVal OType As OutType) As Boolean
-        Try
-            Me.mMutex.WaitOne()
-            AssignOutputDevA = AssignDevice(False, Me.miOutAModule, Me.miOutADev, ModNum, DevNum, OType = OutType.OT_NONE, OType = OutType.OT_SERIAL, InType.IT_NONE)
-            If AssignOutputDevA Then Me.meOutTypeA = OType
-            Me.mMutex.ReleaseMutex()
-        Catch ex As Exception
-            MsgBox("Error: clsB310Loop.AssignOutputDevA. " & ex.ToString)
-            If (Not (Logger Is Nothing)) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, ex.ToString & " " & ex.StackTrace)
-            Me.mMutex.ReleaseMutex()
-        End Try
+        Return AssignOutput("AssignOutputDevA", Me.miOutAModule, Me.miOutADev, Me.meOutTypeA, ModNum, DevNum, OType)
     End Function
 
     Public Function AssignOutputDevB(ByVal ModNum As Integer, ByVal DevNum As Integer, ByVal OType As OutType) As Boolean
-        Try
-            Me.mMutex.WaitOne()
-            AssignOutputDevB = AssignDevice(False, Me.miOutBModule, Me.miOutBDev, ModNum, DevNum, OType = OutType.OT_NONE, OType = OutType.OT_SERIAL, InType.IT_NONE)
-            If AssignOutputDevB Then Me.meOutTypeB = OType
-            Me.mMutex.ReleaseMutex()
-        Catch ex As Exception
-            MsgBox("Error: clsB310Loop.AssignOutputDevB. " & ex.ToString)
-            If (Not (Logger Is Nothing)) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, ex.ToString & " " & ex.StackTrace)
-            Me.mMutex.ReleaseMutex()
-        End Try
+        Return AssignOutput("AssignOutputDevB", Me.miOutBModule, Me.miOutBDev, Me.meOutTypeB, ModNum, DevNum, OType)
     End Function
 
     Public Function AssignAuxOutDev(ByVal ModNum As Integer, ByVal DevNum As Integer, ByVal OType As OutType) As Boolean
+        Return AssignOutput("AssignAuxOutDev", Me.miAuxModule, Me.miAuxOutDev, Me.meAuxOutType, ModNum, DevNum, OType)
+    End Function
+
+    ''' <summary>
+    ''' The output Assign functions; iModule, iDev and eType are the loop's fields for that output.
+    ''' OT_NONE releases it and OT_SERIAL stores the fields without a module.
+    ''' </summary>
+    Private Function AssignOutput(ByVal sCaller As String, ByRef iModule As Integer, ByRef iDev As Integer, ByRef eType As OutType, ByVal ModNum As Integer, ByVal DevNum As Integer, ByVal OType As OutType) As Boolean
         Try
             Me.mMutex.WaitOne()
-            AssignAuxOutDev = AssignDevice(False, Me.miAuxModule, Me.miAuxOutDev, ModNum, DevNum, OType = OutType.OT_NONE, OType = OutType.OT_SERIAL, InType.IT_NONE)
-            If AssignAuxOutDev Then Me.meAuxOutType = OType
+            AssignOutput = AssignDevice(False, iModule, iDev, ModNum, DevNum, OType = OutType.OT_NONE, OType = OutType.OT_SERIAL, InType.IT_NONE)
+            If AssignOutput Then eType = OType
             Me.mMutex.ReleaseMutex()
         Catch ex As Exception
-            MsgBox("Error: clsB310Loop.AssignAuxOutDev. " & ex.ToString)
+            MsgBox("Error: clsB310Loop." & sCaller & ". " & ex.ToString)
             If (Not (Logger Is Nothing)) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, ex.ToString & " " & ex.StackTrace)
             Me.mMutex.ReleaseMutex()
         End Try
