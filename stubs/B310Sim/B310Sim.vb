@@ -148,7 +148,14 @@ Public Class SimPort
                 For Each kv In OutputImages
                     sb.Append(kv.Key & " " & kv.Value & vbLf)
                 Next
-                File.WriteAllText(msOutFile, sb.ToString())
+                ' Written beside the file and moved over it, so a reader sees the old or the new
+                ' file whole.
+                File.WriteAllText(msOutFile & ".tmp", sb.ToString())
+                If File.Exists(msOutFile) Then
+                    File.Replace(msOutFile & ".tmp", msOutFile, Nothing)
+                Else
+                    File.Move(msOutFile & ".tmp", msOutFile)
+                End If
             End If
         End SyncLock
     End Sub

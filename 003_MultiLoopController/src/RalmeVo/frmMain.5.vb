@@ -350,6 +350,9 @@ Partial Public Class frmMain
             ' grdData4.
             Dim grd As DataGridView = CType(tabDispUnits.TabPages.Item("TabPage" & UnitNum).Controls.Item("grdData" & UnitNum + 1), DataGridView) 'base offsize 1
             grd.Rows.Clear() 'clear the grid
+            ' A tab that stays (or none) is selected before the page moves out: Mono paints the tabs
+            ' while the page moves, with a selection that may point past the last page.
+            tabDispUnits.SelectedIndex = If(tabDispUnits.TabPages.Count = 1, -1, If(tabDispUnits.SelectedIndex = 0, 1, 0))
             tabUnits.TabPages.Add(tabDispUnits.TabPages.Item("TabPage" & UnitNum)) 'move the tab back to the hiddent tab control
             rs = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RegPath)
             strVal = "Unit" & UnitNum & " Comm Port"
