@@ -76,6 +76,9 @@ Public Class B310CtrlTests
         Assert.Equal(113, bus.Controllers(0).HdwModules(7).ModID)
         Assert.Equal(2.0!, bus.Controllers(0).HdwModules(1).FWRev)
         Assert.False(bus.Controllers(1).Active)
+        bus.Controllers(1).ControlTimerInterval = 20
+        Thread.Sleep(200)
+        Assert.Equal(0L, bus.Controllers(1).ControlPassCount)
         Assert.Null(bus.Controllers(4))
 
         moSim.Stop()

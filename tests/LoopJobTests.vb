@@ -99,6 +99,10 @@ Public Class LoopJobTests
         Assert.Equal("1", GetDBValue(0, 3, "ControlMode"))
         ChangeSetPoint(0, 3, 5)
         Assert.Equal(10.0!, lp.SetPoint)
+        ' Without hardware the setpoint asked for is what the file keeps.
+        bHasHdw = False
+        ChangeSetPoint(0, 3, 30)
+        Assert.Equal("30", GetDBValue(0, 3, "Setpoint"))
     End Sub
 
     <Fact>
@@ -114,6 +118,10 @@ Public Class LoopJobTests
         Assert.True(WaitFor(Function() Math.Abs(goLoops(0, 3).CurrValue - 50) < 0.001), CStr(goLoops(0, 3).CurrValue))
         Assert.Equal("1000", GetDBValue(0, 3, "InputOffset"))
         Assert.Equal(0.05, CDbl(GetDBValue(0, 3, "CalSpanGain")), 5)
+        ' Without hardware a span calibration leaves the stored one alone.
+        bHasHdw = False
+        ChangeSpanCalib(0, 3, 100)
+        Assert.Equal("1000", GetDBValue(0, 3, "InputOffset"))
     End Sub
 
     <Fact>
@@ -195,6 +203,9 @@ Public Class LoopJobTests
         Assert.Equal("40", GetDBValue(0, 3, "Setpoint"))
         Assert.False(devIF.WriteValue(256 + LOOP3, 5.0))
         Assert.Equal(0.0, devIF.ReadValue(256 + 4 * 8))
+        ChangeLoopActive(0, 3, 0, True)
+        Assert.Equal(0S, devIF.GetQuality(512 + LOOP3))
+        ChangeLoopActive(0, 3, 1, True)
 
         moSim.Stop()
         Assert.True(WaitFor(Function() Not objController(0).Active))

@@ -36,9 +36,13 @@ Public Class ModuleJobTests
         Dim frmAdd As New frmAddModule
         frmAdd.PortNames = New String() {"COM4", "none", "none", "none", "none", "none", "none", "none"}
         frmAdd.Mode = "Add"
-        ' The dialog scans when it is activated, as ShowDialog does.
-        GetType(System.Windows.Forms.Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmAdd, New Object() {EventArgs.Empty})
+        ' The dialog scans when it is first shown, as ShowDialog does.
+        GetType(System.Windows.Forms.Form).GetMethod("OnShown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmAdd, New Object() {EventArgs.Empty})
         Assert.Equal(New Object() {"COM2"}, frmAdd.cmbPort.Items.Cast(Of Object)().ToArray())
+        ' Coming back to the dialog, as after its own message box, keeps the list and the choice.
+        frmAdd.cmbPort.SelectedIndex = 0
+        GetType(System.Windows.Forms.Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmAdd, New Object() {EventArgs.Empty})
+        Assert.Equal("COM2", frmAdd.cmbPort.SelectedItem)
         frmAdd.Dispose()
     End Sub
 

@@ -84,6 +84,10 @@ Public Class ProgramStartTests
         EditSection(sCfg, "[02]", "Loopname", "Temp", "Active", "1", "LoopType", "0", "Setpoint", "37",
                     "InputModule", "5", "InputDevice", "1", "InputType", "7",
                     "OutputModuleA", "5", "OutputADevice", "2", "OutputTypeA", "4", "Units", "degC")
+        ' A blank line between sections of the template does not end it.
+        File.WriteAllText(gsDefFile, File.ReadAllText(gsDefFile).Replace(vbCrLf & "[01]", vbCrLf & vbCrLf & "[01]"))
+        ValidateConfigFile(0)
+        Assert.Contains("Loopname=Temp", File.ReadAllText(sCfg))
         StartUnit0(29)
         Assert.Equal("Bench", UnitIni(0).UnitName)
         Assert.Equal(45, UnitIni(0).GasMixCycleTime)

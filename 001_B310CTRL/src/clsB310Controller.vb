@@ -533,6 +533,7 @@ Public Class clsB310Controller
                 End If
             Next 'n_x
 
+            If Not mCtrlMutex Is Nothing Then mCtrlMutex.Close()
             mCtrlMutex = Nothing
         Catch ex As Exception
             MsgBox("Error: clsB310Controller.Dispose. " & ex.ToString())
@@ -662,8 +663,14 @@ Public Class clsB310Controller
                 End If
 
                 ' The mutex is held from here through the sequence controller tick. SetActive and
-                ' ControlTimerInterval wait on it, so neither can act mid-pass.
+                ' ControlTimerInterval wait on it, so neither can act mid-pass. A tick that got
+                ' the mutex only after SetActive(False) zeroed the CVs runs no pass.
                 mCtrlMutex.WaitOne()
+                If Not mbActive Then
+                    mCtrlMutex.ReleaseMutex()
+                    mbControlFlag = False
+                    Exit Sub
+                End If
 
                 Try
                     'Perform control function on every control loop.
@@ -872,12 +879,13 @@ Public Class clsB310Controller
         End Get
 
         Set(ByVal Value As Integer)
-            ' Holding the mutex makes the change land between passes. The new value becomes the
-            ' timer's due time and period at once, and the next pass uses it for the gas mix
-            ' counter and the sequencer tick.
+            ' Holding the mutex makes the change land between passes. On an active controller the
+            ' new value becomes the timer's due time and period at once; an inactive one keeps its
+            ' timer stopped until SetActive(True). The next pass uses it for the gas mix counter
+            ' and the sequencer tick.
             mCtrlMutex.WaitOne()
             mControlInterval = Value
-            If Not objControlTmr Is Nothing Then
+            If Not objControlTmr Is Nothing And mbActive Then
                 objControlTmr.Change(Value, Value)
             End If
             mCtrlMutex.ReleaseMutex()

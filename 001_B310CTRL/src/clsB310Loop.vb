@@ -1581,10 +1581,11 @@ Partial Public Class clsB310Loop
 
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not (Logger Is Nothing) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.INFO, clsQUAVOVEXEventLogger.LogTargets.FILE, "Disposing clsLoop")
-        ' After this, members that take mMutex throw, since the reference is gone.
+        ' After this, members that take mMutex throw, since the mutex is closed and the reference is gone.
         Me.mfYData = Nothing
         Me.moController = Nothing
         If Not (Me.mMutex Is Nothing) Then
+            Me.mMutex.Close()
             Me.mMutex = Nothing
         End If
     End Sub

@@ -128,7 +128,7 @@ Public Class clsOPCConnection
     Private disposedValue As Boolean = False        ' To detect redundant calls
 
     Private Sub ReleaseConnection()
-        If gConnCount > 1 Then
+        If gConnCount > 0 Then
             gConnCount = gConnCount - 1
         End If
     End Sub

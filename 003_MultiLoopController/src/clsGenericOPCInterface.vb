@@ -81,8 +81,9 @@ Public Class clsGenericOPCInterface
         If goLoops(chn, ctl) Is Nothing Then Return 0
 
         Try
-            If (Not goLoops(chn, ctl).LoopType = clsB310Loop.LpType.LT_NONE) And objControlBus(chn).Controllers(0).Active Then
-                ' &HC0 is OPC Good quality; 0 is Bad, which is also the default returned when an
+            If (Not goLoops(chn, ctl).LoopType = clsB310Loop.LpType.LT_NONE) And goLoops(chn, ctl).Active And objControlBus(chn).Controllers(0).Active Then
+                ' &HC0 is OPC Good quality, for an active loop, as ReadValue and WriteValue need,
+                ' while its unit answers; 0 is Bad, which is also the default returned when an
                 ' exception is caught.
                 GetQuality = &HC0
             Else

@@ -441,17 +441,6 @@ Public Class frmAddLoop
                                 End If
                             End If
 
-
-                            If outDevs(I).LpAssgn = -1 Then
-                                'Loop is unassigned and can be assigned
-                                cmbOutDev.Items.Add("Analog Out " & I + 7 & " (0-5V)")
-                            ElseIf (goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_ANALOG Or goLoops(m_Unit, m_Loop).LoopType = B310CTRL.clsB310Loop.LpType.LT_VSPUMP) AndAlso (outDevs(I).LpAssgn = goLoops(m_Unit, m_Loop).LpNumber) Then
-                                'This loop is already assigned the VS pump loop on this module, it is available.
-                                cmbOutDev.Items.Add("Analog Out " & I + 7 & " (0-5V)")
-                                cmbOutDev.SelectedItem = "Analog Out " & I + 7 & " (0-5V)"
-                                MyFlag = True
-                            End If
-
                         Next
                     End If
                 End If
@@ -721,9 +710,9 @@ Public Class frmAddLoop
 
             VSPumpDev = cmbOutDev.SelectedItem
             If VSPumpDev <> "None" Then
-                ' Two characters from position 11 are the space and the first digit, so "Analog
-                ' Out 4 (0-5V)" becomes " 4".
-                VSPumpDev = Mid(VSPumpDev, 11, 2)
+                ' Three characters from position 11 are the space and one or two digits, so "Analog
+                ' Out 4 (0-5V)" becomes " 4 " and "Analog Out 10" becomes " 10".
+                VSPumpDev = Mid(VSPumpDev, 11, 3)
             End If
 
             ' "None" on both sides fails both tests. One device is enough.
@@ -815,6 +804,7 @@ Public Class frmAddLoop
                 ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.IT_ANALOG, False)
                 ChangeLoopInputAssignment(m_Unit, m_Loop, ModNum, modLoopNum, 7, False)
             Else
+                ChangeLoopInputType(m_Unit, m_Loop, B310CTRL.clsB310Loop.InType.IT_NONE, False)
                 ChangeLoopInputAssignment(m_Unit, m_Loop, 255, 0, 0, False)
             End If
 
@@ -862,8 +852,8 @@ Public Class frmAddLoop
         ElseIf optVS05.Checked Then
             VSPumpDev = cmbOutDev.SelectedItem
             ' "Analog Out 9" becomes " 9", giving 8, then module 7, index 1. "Analog Out 5 (0-5V)"
-            ' becomes " 5", giving 4, then module 5, index 5.
-            VSPumpDev = Mid(VSPumpDev, 11, 2)
+            ' becomes " 5 ", giving 4, then module 5, index 5. "Analog Out 11 (0-5V)" becomes " 11".
+            VSPumpDev = Mid(VSPumpDev, 11, 3)
             If Not IsNumeric(VSPumpDev) Then
                 MsgBox("You must select  an output device.", MsgBoxStyle.OkOnly, "Add Loop Error")
                 Exit Sub
@@ -926,7 +916,7 @@ Public Class frmAddLoop
             End If
         ElseIf optVS420.Checked Then
             VSPumpDev = cmbOutDev.SelectedItem
-            VSPumpDev = Mid(VSPumpDev, 11, 2)
+            VSPumpDev = Mid(VSPumpDev, 11, 3)
             If Not IsNumeric(VSPumpDev) Then
                 MsgBox("You must select  an output device.", MsgBoxStyle.OkOnly, "Add Loop Error")
                 Exit Sub
@@ -1194,7 +1184,9 @@ Public Class frmAddLoop
             If chk.ShowDialog() = DialogResult.OK Then
                 oKey.SetValue("Warn Output Setting", "False")
             End If
+            chk.Dispose()
         End If
+        oKey.Close()
         oKey = Nothing
     End Sub
 

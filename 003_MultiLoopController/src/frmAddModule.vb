@@ -139,7 +139,7 @@ Public Class frmAddModule
         Next
     End Sub
 
-    Private Sub frmAddModule_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmAddModule_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         lblScan.Visible = True
         cmbPort.Enabled = False
         ' Paints the scan label before the blocking scan begins.

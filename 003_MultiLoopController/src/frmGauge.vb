@@ -76,6 +76,7 @@ Public Class frmGauge
         Timer1.Enabled = False
 
         LoopNumForm.ShowDialog()
+        LoopNumForm.Dispose()
 
         ' A LoopNum of -1 after the dialog hides this screen without reloading it.
         If LoopNumForm.LoopNum = -1 Then
@@ -103,8 +104,8 @@ Public Class frmGauge
         ' the same format; output and gains keep fixed formats.
         btnClose.Focus()
 
-        'QUAVOVEX-1291
-        Select Case goLoops(mUnit, mLpIndex).DecimalPlaces
+        'QUAVOVEX-1291 (outside loops 0 to 31 the format stays as it was)
+        Select Case If(mLpIndex >= 0 And mLpIndex < 32, goLoops(mUnit, mLpIndex).DecimalPlaces, -1)
             Case 0
                 strFormat = "F0"
             Case 1

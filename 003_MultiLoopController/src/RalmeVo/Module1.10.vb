@@ -489,8 +489,12 @@ Partial Module Module1
         ' Each default line is matched against the current config line by its key up to "=", or by
         ' its section header up to "]". A config line is consumed only on a match. On a mismatch
         ' the default is written and the same config line is tried against the next default.
-        While sDefLine <> ""
-            If sCfgLine = "" Then
+        ' Blank config lines are skipped; only the end of a file ends its lines.
+        While Not sDefLine Is Nothing
+            While Not sCfgLine Is Nothing AndAlso sCfgLine.Length = 0
+                sCfgLine = srCfg.ReadLine
+            End While
+            If sCfgLine Is Nothing Then
                 swTemp.WriteLine(sDefLine)
                 bValid = False
             Else

@@ -45,7 +45,7 @@ Partial Module Module1
             End If
 
             For lActiveCount = 0 To 31
-               goLoops(iUnit, lCount).LoopType = clsB310Loop.LpType.LT_NONE
+               goLoops(iUnit, lActiveCount).LoopType = clsB310Loop.LpType.LT_NONE
             Next lActiveCount
 
             'read in the controller parameters

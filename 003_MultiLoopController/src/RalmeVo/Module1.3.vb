@@ -71,111 +71,111 @@ Partial Module Module1
                 Else
                     aSections(X) = ("[Loop0" & CStr(X + 1) & "]" & vbCr & vbLf)
                 End If
-                aSections(X) = aSections(X) & "LoopName=" & goLoops(UnitNumber, X).LpName & vbCr & vbLf
-                aSections(X) = aSections(X) & "Setpoint=" & goLoops(UnitNumber, X).SetPoint & vbCr & vbLf
-                aSections(X) = aSections(X) & "Units=" & goLoops(UnitNumber, X).Units & vbCr & vbLf
-                aSections(X) = aSections(X) & "DispNum=" & goLoops(UnitNumber, X).DisplayNumber & vbCr & vbLf
+                aSections(X) = aSections(X) & "LoopName=" & goLoops(iUnit, X).LpName & vbCr & vbLf
+                aSections(X) = aSections(X) & "Setpoint=" & goLoops(iUnit, X).SetPoint & vbCr & vbLf
+                aSections(X) = aSections(X) & "Units=" & goLoops(iUnit, X).Units & vbCr & vbLf
+                aSections(X) = aSections(X) & "DispNum=" & goLoops(iUnit, X).DisplayNumber & vbCr & vbLf
                 ' Boolean settings are written as 1 or 0 rather than True or False.
-                If goLoops(UnitNumber, X).Active Then
+                If goLoops(iUnit, X).Active Then
                     aSections(X) = (aSections(X) & "Active=1" & vbCr & vbLf)
                 Else
                     aSections(X) = (aSections(X) & "Active=0" & vbCr & vbLf)
                 End If
-                aSections(X) = aSections(X) & "AuxOutAction=" & goLoops(UnitNumber, X).AuxOutAction & vbCr & vbLf
-                aSections(X) = aSections(X) & "AuxOutputDevice=" & goLoops(UnitNumber, X).AuxOutputDevice & vbCr & vbLf
-                aSections(X) = aSections(X) & "AuxOutputModule=" & goLoops(UnitNumber, X).AuxOutputModule & vbCr & vbLf
-                aSections(X) = aSections(X) & "AuxOutType=" & goLoops(UnitNumber, X).AuxOutType & vbCr & vbLf
-                aSections(X) = aSections(X) & "CalFlowRate=" & goLoops(UnitNumber, X).PumpCalFlowRate & vbCr & vbLf
-                aSections(X) = aSections(X) & "CalSpanGain=" & goLoops(UnitNumber, X).CalSpanGain & vbCr & vbLf
-                aSections(X) = aSections(X) & "CascadeFrom=" & goLoops(UnitNumber, X).CascadeFrom & vbCr & vbLf
-                If goLoops(UnitNumber, X).CascadeEnable Then
+                aSections(X) = aSections(X) & "AuxOutAction=" & goLoops(iUnit, X).AuxOutAction & vbCr & vbLf
+                aSections(X) = aSections(X) & "AuxOutputDevice=" & goLoops(iUnit, X).AuxOutputDevice & vbCr & vbLf
+                aSections(X) = aSections(X) & "AuxOutputModule=" & goLoops(iUnit, X).AuxOutputModule & vbCr & vbLf
+                aSections(X) = aSections(X) & "AuxOutType=" & goLoops(iUnit, X).AuxOutType & vbCr & vbLf
+                aSections(X) = aSections(X) & "CalFlowRate=" & goLoops(iUnit, X).PumpCalFlowRate & vbCr & vbLf
+                aSections(X) = aSections(X) & "CalSpanGain=" & goLoops(iUnit, X).CalSpanGain & vbCr & vbLf
+                aSections(X) = aSections(X) & "CascadeFrom=" & goLoops(iUnit, X).CascadeFrom & vbCr & vbLf
+                If goLoops(iUnit, X).CascadeEnable Then
                     aSections(X) = (aSections(X) & "CascadeEnable=1" & vbCr & vbLf)
                 Else
                     aSections(X) = (aSections(X) & "CascadeEnable=0" & vbCr & vbLf)
                 End If
-                aSections(X) = aSections(X) & "CascadeGain=" & goLoops(UnitNumber, X).CascadeGain & vbCr & vbLf
-                If goLoops(UnitNumber, X).CascLinear Then
+                aSections(X) = aSections(X) & "CascadeGain=" & goLoops(iUnit, X).CascadeGain & vbCr & vbLf
+                If goLoops(iUnit, X).CascLinear Then
                     aSections(X) = (aSections(X) & "CascadeLinear=1" & vbCr & vbLf)
                 Else
                     aSections(X) = (aSections(X) & "CascadeLinear=0" & vbCr & vbLf)
                 End If
-                aSections(X) = aSections(X) & "CascadeHiLim=" & goLoops(UnitNumber, X).CascadeHiLim & vbCr & vbLf
-                aSections(X) = aSections(X) & "CascadeLoLim=" & goLoops(UnitNumber, X).CascadeLoLim & vbCr & vbLf
-                aSections(X) = aSections(X) & "CascadeOffset=" & goLoops(UnitNumber, X).CascadeOffset & vbCr & vbLf
-                aSections(X) = aSections(X) & "ControlMode=" & goLoops(UnitNumber, X).ControlMode & vbCr & vbLf
-                aSections(X) = aSections(X) & "DeadBand=" & goLoops(UnitNumber, X).DeadBand & vbCr & vbLf
-                aSections(X) = aSections(X) & "DecimalPlaces=" & goLoops(UnitNumber, X).DecimalPlaces & vbCr & vbLf
-                aSections(X) = aSections(X) & "DispHighLimit=" & goLoops(UnitNumber, X).DisplayHighLimit & vbCr & vbLf
-                aSections(X) = aSections(X) & "DispLowLimit=" & goLoops(UnitNumber, X).DisplayLowLimit & vbCr & vbLf
-                aSections(X) = aSections(X) & "DGain=" & goLoops(UnitNumber, X).DGain & vbCr & vbLf
-                If goLoops(UnitNumber, X).EnableCalibration Then
+                aSections(X) = aSections(X) & "CascadeHiLim=" & goLoops(iUnit, X).CascadeHiLim & vbCr & vbLf
+                aSections(X) = aSections(X) & "CascadeLoLim=" & goLoops(iUnit, X).CascadeLoLim & vbCr & vbLf
+                aSections(X) = aSections(X) & "CascadeOffset=" & goLoops(iUnit, X).CascadeOffset & vbCr & vbLf
+                aSections(X) = aSections(X) & "ControlMode=" & goLoops(iUnit, X).ControlMode & vbCr & vbLf
+                aSections(X) = aSections(X) & "DeadBand=" & goLoops(iUnit, X).DeadBand & vbCr & vbLf
+                aSections(X) = aSections(X) & "DecimalPlaces=" & goLoops(iUnit, X).DecimalPlaces & vbCr & vbLf
+                aSections(X) = aSections(X) & "DispHighLimit=" & goLoops(iUnit, X).DisplayHighLimit & vbCr & vbLf
+                aSections(X) = aSections(X) & "DispLowLimit=" & goLoops(iUnit, X).DisplayLowLimit & vbCr & vbLf
+                aSections(X) = aSections(X) & "DGain=" & goLoops(iUnit, X).DGain & vbCr & vbLf
+                If goLoops(iUnit, X).EnableCalibration Then
                     aSections(X) = aSections(X) & "EnableCalibration=1" & vbCr & vbLf
                 Else
                     aSections(X) = aSections(X) & "EnableCalibration=0" & vbCr & vbLf
                 End If
-                aSections(X) = aSections(X) & "IGain=" & goLoops(UnitNumber, X).IGain & vbCr & vbLf
-                aSections(X) = aSections(X) & "InputDevice=" & goLoops(UnitNumber, X).InputDevice & vbCr & vbLf
-                aSections(X) = aSections(X) & "InputModule=" & goLoops(UnitNumber, X).InputModule & vbCr & vbLf
-                aSections(X) = aSections(X) & "InputOffset=" & goLoops(UnitNumber, X).InputOffset & vbCr & vbLf
-                aSections(X) = aSections(X) & "InputType=" & goLoops(UnitNumber, X).InputType & vbCr & vbLf
-                aSections(X) = aSections(X) & "LoopType=" & goLoops(UnitNumber, X).LoopType & vbCr & vbLf
-                If goLoops(UnitNumber, X).mAmp0To20 Then
+                aSections(X) = aSections(X) & "IGain=" & goLoops(iUnit, X).IGain & vbCr & vbLf
+                aSections(X) = aSections(X) & "InputDevice=" & goLoops(iUnit, X).InputDevice & vbCr & vbLf
+                aSections(X) = aSections(X) & "InputModule=" & goLoops(iUnit, X).InputModule & vbCr & vbLf
+                aSections(X) = aSections(X) & "InputOffset=" & goLoops(iUnit, X).InputOffset & vbCr & vbLf
+                aSections(X) = aSections(X) & "InputType=" & goLoops(iUnit, X).InputType & vbCr & vbLf
+                aSections(X) = aSections(X) & "LoopType=" & goLoops(iUnit, X).LoopType & vbCr & vbLf
+                If goLoops(iUnit, X).mAmp0To20 Then
                     aSections(X) = aSections(X) & "mAmp0To20=1" & vbCr & vbLf
                 Else
                     aSections(X) = aSections(X) & "mAmp0To20=0" & vbCr & vbLf
                 End If
-                aSections(X) = aSections(X) & "NormConst=" & goLoops(UnitNumber, X).NormConst & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputAction=" & goLoops(UnitNumber, X).OutputAction & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputADevice=" & goLoops(UnitNumber, X).OutputADevice & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputBDevice=" & goLoops(UnitNumber, X).OutputBDevice & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputModuleA=" & goLoops(UnitNumber, X).OutputModuleA & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputModuleB=" & goLoops(UnitNumber, X).OutputModuleB & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputMult=" & goLoops(UnitNumber, X).OutputMult & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputTypeA=" & goLoops(UnitNumber, X).OutputTypeA & vbCr & vbLf
-                aSections(X) = aSections(X) & "OutputTypeB=" & goLoops(UnitNumber, X).OutputTypeB & vbCr & vbLf
+                aSections(X) = aSections(X) & "NormConst=" & goLoops(iUnit, X).NormConst & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputAction=" & goLoops(iUnit, X).OutputAction & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputADevice=" & goLoops(iUnit, X).OutputADevice & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputBDevice=" & goLoops(iUnit, X).OutputBDevice & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputModuleA=" & goLoops(iUnit, X).OutputModuleA & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputModuleB=" & goLoops(iUnit, X).OutputModuleB & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputMult=" & goLoops(iUnit, X).OutputMult & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputTypeA=" & goLoops(iUnit, X).OutputTypeA & vbCr & vbLf
+                aSections(X) = aSections(X) & "OutputTypeB=" & goLoops(iUnit, X).OutputTypeB & vbCr & vbLf
                 ' OutputPercent is always written as 0, not read from the loop.
                 aSections(X) = aSections(X) & "OutputPercent=" & 0 & vbCr & vbLf
-                aSections(X) = aSections(X) & "PGain=" & goLoops(UnitNumber, X).PGain & vbCr & vbLf
-                If goLoops(UnitNumber, X).Primary Then
+                aSections(X) = aSections(X) & "PGain=" & goLoops(iUnit, X).PGain & vbCr & vbLf
+                If goLoops(iUnit, X).Primary Then
                     aSections(X) = aSections(X) & "Primary1=1" & vbCr & vbLf
                 Else
                     aSections(X) = aSections(X) & "Primary1=0" & vbCr & vbLf
                 End If
-                aSections(X) = aSections(X) & "PumpAsgn=" & goLoops(UnitNumber, X).PumpAssign & vbCr & vbLf
-                aSections(X) = aSections(X) & "PWMPeriod=" & goLoops(UnitNumber, X).PWMPeriod & vbCr & vbLf
+                aSections(X) = aSections(X) & "PumpAsgn=" & goLoops(iUnit, X).PumpAssign & vbCr & vbLf
+                aSections(X) = aSections(X) & "PWMPeriod=" & goLoops(iUnit, X).PWMPeriod & vbCr & vbLf
                 ' RawInput is always written as 0, not read from the loop.
                 aSections(X) = aSections(X) & "RawInput=" & 0 & vbCr & vbLf
-                aSections(X) = aSections(X) & "Sensitivity=" & goLoops(UnitNumber, X).Sensitivity & vbCr & vbLf
-                aSections(X) = aSections(X) & "SetptHighLimit=" & goLoops(UnitNumber, X).SPHighLimit & vbCr & vbLf
-                aSections(X) = aSections(X) & "SetptLowLimit=" & goLoops(UnitNumber, X).SPLowLimit & vbCr & vbLf
-                aSections(X) = aSections(X) & "TotalFlowRate=" & goLoops(UnitNumber, X).PumpTotalFlowRate & vbCr & vbLf
-                aSections(X) = aSections(X) & "ZeroStandard=" & goLoops(UnitNumber, X).ZeroStandard & vbCr & vbLf
-                aSections(X) = aSections(X) & "ABSLow=" & goLoops(UnitNumber, X).ABSLowLimit & vbCr & vbLf
-                aSections(X) = aSections(X) & "ABSHigh=" & goLoops(UnitNumber, X).ABSHighLimit & vbCr & vbLf
-                If goLoops(UnitNumber, X).ABSEnable Then
+                aSections(X) = aSections(X) & "Sensitivity=" & goLoops(iUnit, X).Sensitivity & vbCr & vbLf
+                aSections(X) = aSections(X) & "SetptHighLimit=" & goLoops(iUnit, X).SPHighLimit & vbCr & vbLf
+                aSections(X) = aSections(X) & "SetptLowLimit=" & goLoops(iUnit, X).SPLowLimit & vbCr & vbLf
+                aSections(X) = aSections(X) & "TotalFlowRate=" & goLoops(iUnit, X).PumpTotalFlowRate & vbCr & vbLf
+                aSections(X) = aSections(X) & "ZeroStandard=" & goLoops(iUnit, X).ZeroStandard & vbCr & vbLf
+                aSections(X) = aSections(X) & "ABSLow=" & goLoops(iUnit, X).ABSLowLimit & vbCr & vbLf
+                aSections(X) = aSections(X) & "ABSHigh=" & goLoops(iUnit, X).ABSHighLimit & vbCr & vbLf
+                If goLoops(iUnit, X).ABSEnable Then
                     aSections(X) = aSections(X) & "ABSEnable=1" & vbCr & vbLf
                 Else
                     aSections(X) = aSections(X) & "ABSEnable=0" & vbCr & vbLf
                 End If
-                If goLoops(UnitNumber, X).ABSAudible Then
+                If goLoops(iUnit, X).ABSAudible Then
                     aSections(X) = aSections(X) & "ABSAudible=1" & vbCr & vbLf
                 Else
                     aSections(X) = aSections(X) & "ABSAudible=0" & vbCr & vbLf
                 End If
-                aSections(X) = aSections(X) & "DEVLow=" & goLoops(UnitNumber, X).DEVLowLimit & vbCr & vbLf
-                aSections(X) = aSections(X) & "DEVHigh=" & goLoops(UnitNumber, X).DEVHighLimit & vbCr & vbLf
-                If goLoops(UnitNumber, X).DEVEnable Then
+                aSections(X) = aSections(X) & "DEVLow=" & goLoops(iUnit, X).DEVLowLimit & vbCr & vbLf
+                aSections(X) = aSections(X) & "DEVHigh=" & goLoops(iUnit, X).DEVHighLimit & vbCr & vbLf
+                If goLoops(iUnit, X).DEVEnable Then
                     aSections(X) = aSections(X) & "DEVEnable=1" & vbCr & vbLf
                 Else
                     aSections(X) = aSections(X) & "DEVEnable=0" & vbCr & vbLf
                 End If
-                If goLoops(UnitNumber, X).DEVAudible Then
+                If goLoops(iUnit, X).DEVAudible Then
                     aSections(X) = aSections(X) & "DEVAudible=1" & vbCr & vbLf
                 Else
                     aSections(X) = aSections(X) & "DEVAudible=0" & vbCr & vbLf
                 End If
                 ' The shutdown setting comes from gAlmShut, not from the loop object.
-                aSections(X) = aSections(X) & "ShutDown=" & gAlmShut(UnitNumber, X) & vbCr & vbLf
+                aSections(X) = aSections(X) & "ShutDown=" & gAlmShut(iUnit, X) & vbCr & vbLf
                 Dim sTag() As String
                 Dim sVal() As String
                 ReDim sTag(5)
@@ -428,7 +428,7 @@ Partial Module Module1
     ''' The setpoint saved to the database is the value read back from the loop object.
     ''' </summary>
     Public Sub ChangeSetPoint(ByVal iUnit As Integer, ByVal iLoop As Integer, ByVal fValue As Double)
-        Dim mySetpoint As Double
+        Dim mySetpoint As Double = fValue
         Dim sTag As String = "Setpoint"
         Try
             If bHasHdw Then
@@ -437,8 +437,7 @@ Partial Module Module1
                 ' raw argument.
                 mySetpoint = goLoops(iUnit, iLoop).SetPoint
             End If
-            ' mySetpoint is set only inside the hardware branch. Without hardware it stays at its
-            ' Double default of 0, and that is what gets saved.
+            ' Without hardware the requested setpoint is saved as it was passed in.
             SaveDBValue(iUnit, iLoop, sTag, CStr(mySetpoint), True)
 
         Catch bad As Exception

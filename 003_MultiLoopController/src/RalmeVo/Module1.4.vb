@@ -223,11 +223,11 @@ Partial Module Module1
 
         Const sCaption As String = "DisplayHighLimit"
 
-        Dim fLowLimit As Double
+        Dim fLowLimit As Double = fValue
 
         Try
-            ' Without hardware fLowLimit stays 0, so any value below 0 is raised to 0 before
-            ' saving.
+            ' Without hardware there is no low limit to compare with, so the value is saved as
+            ' it is.
             If (bHasHdw = True) Then
                 fLowLimit = goLoops(iUnit, iLoop).DisplayLowLimit
             End If
@@ -263,12 +263,12 @@ Partial Module Module1
 
         Const sCaption As String = "DisplayLowLimit"
 
-        Dim fHighLimit As Double
+        Dim fHighLimit As Double = fValue
 
         Try
 
-            ' Without hardware fHighLimit stays 0, so any positive value is cut to 0 before
-            ' saving.
+            ' Without hardware there is no high limit to compare with, so the value is saved as
+            ' it is.
             If (bHasHdw = True) Then
                 fHighLimit = goLoops(iUnit, iLoop).DisplayHighLimit
             End If
@@ -574,14 +574,16 @@ Partial Module Module1
         Try
             Dim fValues(3) As Double
 
-            ' Unlike the zero calibration, the saves below run even without hardware, and they
-            ' then write 0 for all three values.
+            ' As with the zero calibration, nothing is saved without hardware, so the stored
+            ' calibration stays as it was.
             If (bHasHdw = True) Then
                 goLoops(iUnit, iLoop).SetSpan(fValue)
 
                 fValues(0) = goLoops(iUnit, iLoop).CalSpanGain
                 fValues(1) = goLoops(iUnit, iLoop).InputOffset
                 fValues(2) = goLoops(iUnit, iLoop).ZeroStandard
+            Else
+                Exit Sub
             End If
 
             SaveDBValue(iUnit, iLoop, sLpSetting(0), CStr(fValues(0)), False)

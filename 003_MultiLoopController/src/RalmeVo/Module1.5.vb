@@ -389,6 +389,7 @@ Partial Module Module1
             End If
 
         Catch excpt As Exception
+            MsgBox(excpt.Message & ControlChars.CrLf & ControlChars.CrLf & excpt.StackTrace, MsgBoxStyle.Critical, "ERROR:Module1-FillUnitIni")
             If Not EvLogger Is Nothing Then _
                     EvLogger.LogEvent(clsQUAVOVEXEventLogger.LogType.Error, clsQUAVOVEXEventLogger.LogTargets.LocalOnly, excpt.Message & excpt.StackTrace)
         Finally
@@ -576,6 +577,8 @@ Partial Module Module1
 
             If Dir(sFile, FileAttribute.Normal) = "" Then
             Else
+                ' The old file is kept as a copy with the extension "tmp", as the history files are.
+                cFile = Mid(sFile, 1, Len(sFile) - 3) & "tmp"
                 FileCopy(sFile, cFile)
                 Kill(sFile)
 

@@ -584,8 +584,7 @@ Partial Module Module1
         Dim sTag As String = "LoopType"
 
         Try
-            ' The save sits inside the hardware check, so without hardware nothing is stored for
-            ' the loop type.
+            ' As with the other setters, the loop type is saved with or without hardware.
             If bHasHdw = True Then
                 ' A non-numeric value is not sent to the loop but is still saved.
                 If IsNumeric(iValue) Then
@@ -597,8 +596,8 @@ Partial Module Module1
                         goLoops(iUnit, iLoop).SerialConfigFile = ""
                     End If
                 End If
-                SaveDBValue(iUnit, iLoop, sTag, iValue, Flush)
             End If
+            SaveDBValue(iUnit, iLoop, sTag, iValue, Flush)
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & vbCrLf & ex.StackTrace, MsgBoxStyle.Critical, "ERROR:Module1-ChgLoopType")
             If EvLogger Is Nothing Then Exit Sub

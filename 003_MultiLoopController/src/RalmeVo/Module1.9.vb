@@ -467,10 +467,9 @@ Partial Module Module1
 
                     For ix = 0 To (nx - 1)
                         'alarm is before 30 days ago
-                        dOld = tAlarm(ix).TimeOfAlarm
+                        dOld = Date.ParseExact(tAlarm(ix).TimeOfAlarm, "dd MMM yyyy   HH:mm:ss", Globalization.DateTimeFormatInfo.InvariantInfo)
                         ' Only alarms more than 30 whole calendar days old are removed.
-                        ' TimeOfAlarm is a string, converted to Date through late binding under
-                        ' Option Strict Off.
+                        ' TimeOfAlarm is read in the invariant format it was written in.
                         If DateDiff(DateInterval.Day, dOld, Now) > 30 Then
                             RemoveHisRecord(ny, tAlarm(ix).idx)
                         End If
@@ -587,7 +586,7 @@ Partial Module Module1
         iIdx = 0
 
         Try
-            tFile = New StreamReader(gsAlmHisFile00)
+            tFile = New StreamReader(sfile)
             sTemp = tFile.ReadLine
             Do While sTemp <> ""
                 sFirst = Mid(sTemp, 1, 1)

@@ -30,7 +30,9 @@ Namespace RalmeVo
             Set(ByVal Value As Lang)
                 meLang = Value
 
-                ' Cleared first so a failed load leaves no earlier language's strings in use.
+                ' Released and cleared first so a failed load leaves no earlier language's strings
+                ' in use, and no earlier resource file open.
+                If Not rm Is Nothing Then rm.ReleaseAllResources()
                 rm = Nothing
                 If Value = Lang.English Then
                     ' AppPath is joined without a separator, so it must end with one.

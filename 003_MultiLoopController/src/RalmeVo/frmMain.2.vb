@@ -343,10 +343,6 @@ Partial Public Class frmMain
                             LastAlmLoop = loopcnt
                             Exit For
                         End If
-                        If loopcnt = 31 And i = 31 Then
-                            unitcnt = unitcnt + 1
-                            If unitcnt > 3 Then unitcnt = unitcnt - 4
-                        End If
                     Next
                     almcnt = almcnt + 1
                 Loop

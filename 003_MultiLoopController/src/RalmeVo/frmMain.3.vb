@@ -21,6 +21,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Return -1
         End Try
     End Function
 
@@ -41,6 +42,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Return -1
         End Try
     End Function
 #End Region
@@ -332,6 +334,7 @@ Partial Public Class frmMain
             End If
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
 
@@ -362,6 +365,7 @@ Partial Public Class frmMain
             End If
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
 
@@ -393,6 +397,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
 
@@ -484,6 +489,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
 #End Region

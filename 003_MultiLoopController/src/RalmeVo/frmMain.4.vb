@@ -61,6 +61,7 @@ Partial Public Class frmMain
             ' Any exception, including a failed cast of the name cell to String, ends here with
             ' the full exception text.
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
 
     End Sub
@@ -112,6 +113,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
 
     End Sub
@@ -163,6 +165,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
 
     End Sub
@@ -291,6 +294,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
 
     End Sub

@@ -54,6 +54,7 @@ Partial Public Class frmMain
             UpdateGrid(5)
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
 
@@ -91,6 +92,7 @@ Partial Public Class frmMain
             UpdateGrid(6)
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
 
@@ -128,6 +130,7 @@ Partial Public Class frmMain
             UpdateGrid(7)
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
     ''' <summary>
@@ -307,6 +310,7 @@ Partial Public Class frmMain
                 End If
             End If
         End If
+        rs.Close()
         frmAdd.Dispose() 'prepare frmAddModule for closing
         frmAdd = Nothing
         CfgBusyFlag = False
@@ -358,6 +362,7 @@ Partial Public Class frmMain
             strVal = "Unit" & UnitNum & " Comm Port"
             ' The value is set to "none" rather than deleted, so the slot keeps a registry entry.
             rs.SetValue(strVal, "none")
+            rs.Close()
             CommPort(UnitNum) = "none"
             For i = 0 To 31 'remove items from OPC
                 RemoveLoopOPCItems(UnitNum, i)
@@ -422,6 +427,7 @@ Partial Public Class frmMain
         strVal(5) = CStr(rs.GetValue("Unit5 Comm Port", "")) 'assign config data to array
         strVal(6) = CStr(rs.GetValue("Unit6 Comm Port", ""))
         strVal(7) = CStr(rs.GetValue("Unit7 Comm Port", "")) 'assign config data to array
+        rs.Close()
         For i = 0 To 7
             UnitNames(i) = UnitIni(i).UnitName
         Next i
@@ -440,6 +446,7 @@ Partial Public Class frmMain
                 For i = 0 To 7
                     If UnitIni(i).UnitName = frmAdd.ModuleName Then 'already exists
                         Res = MsgBox("This unit name is already in use.  All unit names must be unique.", MsgBoxStyle.OkOnly, "QUAVOVEX Analog Input/Output Module")
+                        frmAdd.Dispose()
                         CfgBusyFlag = False
                         Exit Sub
                     End If
@@ -459,11 +466,13 @@ Partial Public Class frmMain
             ' Same parsing as in AddIOModule: "COM5" gives 5.
             Ind = CInt(Microsoft.VisualBasic.Right(frmAdd.Port, Len(frmAdd.Port) - 3))
             ' The bus is rebuilt if the chosen port differs from the registry or from the port the
-            ' live bus is using, even when the registry already matches.
-            If frmAdd.Port <> strVal(UnitNum) Or Ind <> objControlBus(UnitNum).CommPort Then
+            ' live bus is using, even when the registry already matches, or when an earlier
+            ' reconnect failed and left no bus.
+            If frmAdd.Port <> strVal(UnitNum) OrElse objControlBus(UnitNum) Is Nothing OrElse Ind <> objControlBus(UnitNum).CommPort Then
                 rs = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RegPath)
                 PName = "Unit" & UnitNum & " Comm Port"
                 rs.SetValue(PName, frmAdd.Port) 'write new port
+                rs.Close()
                 CommPort(UnitNum) = frmAdd.Port
                 If objController(UnitNum) IsNot Nothing Then
                     objController(UnitNum) = Nothing
@@ -495,13 +504,16 @@ Partial Public Class frmMain
                         Call SendFileDBtoDLL(UnitNum, i)
                     Next i
                 Else
-                    MsgBox("Failed to establish communications with IO module " & frmAdd.ModuleName & ".", MsgBoxStyle.OkOnly, "QUAVOVEX Analog Input/Output Module")
+                    ' The unit is cleared before the message, so the timer does not refresh its
+                    ' grid from the loops of the disposed bus while the message is open.
                     objControlBus(UnitNum).Dispose()
                     objControlBus(UnitNum) = Nothing
                     objController(UnitNum) = Nothing
+                    MsgBox("Failed to establish communications with IO module " & frmAdd.ModuleName & ".", MsgBoxStyle.OkOnly, "QUAVOVEX Analog Input/Output Module")
                 End If
             End If
         End If
+        frmAdd.Dispose()
         CfgBusyFlag = False
     End Sub
 End Class

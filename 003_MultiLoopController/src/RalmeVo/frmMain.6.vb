@@ -64,6 +64,7 @@ Partial Public Class frmMain
             theBrush = New SolidBrush(Color.White)
 
             theGraphics.FillRectangle(theBrush, e.Bounds)
+            theBrush.Dispose()
 
             ' A tab with no matching controller is coloured the same as an inactive unit.
             If (iUnit >= 0) AndAlso (objController(iUnit) IsNot Nothing) Then
@@ -89,6 +90,7 @@ Partial Public Class frmMain
             End If
 
             theGraphics.FillRectangle(theBrush, e.Bounds)
+            theBrush.Dispose()
             theBrush = New SolidBrush(Color.Black)
 
             theGraphics.DrawString(theTitle, Me.tabDispUnits.Font, theBrush, theRect, theFormat)

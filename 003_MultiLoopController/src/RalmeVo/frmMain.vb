@@ -95,10 +95,9 @@ Partial Public Class frmMain
             End If
             'close any open GUIs
             Dim processes() As Process = Process.GetProcessesByName("QUAVOVEXUtility")
-            ' Only the first matching process is killed.
-            If processes.Length > 0 Then
-                processes(0).Kill()
-            End If
+            For Each oProcess As Process In processes
+                oProcess.Kill()
+            Next
 
             'Create the event logger
             EvLogger = New clsQUAVOVEXEventLogger(WRITEDRIVE + "Active\EventLog.log", "NBSCTRL event log")
@@ -195,6 +194,7 @@ Partial Public Class frmMain
                 frmAdd.Dispose()
                 frmAdd = Nothing
             End While
+            keyCmdHKLM.Close()
             Dim numPorts As Integer
             'See if the com ports are valid and create a controlbus for each.
             For jr As Integer = 0 To 7
@@ -244,7 +244,7 @@ Partial Public Class frmMain
             ' loop objects are copied.
             System.Threading.Thread.Sleep(3000)
             For MyUnitNum As Integer = 0 To 7
-                If Not (objControlBus(MyUnitNum) Is Nothing) Then
+                If Not (objControlBus(MyUnitNum) Is Nothing) AndAlso Not (objController(MyUnitNum) Is Nothing) Then
                     ' As in UpdateControllerStatus, an active controller means the hardware is
                     ' there, so the settings below reach the loops.
                     If objController(MyUnitNum).Active Then bHasHdw = True
@@ -273,7 +273,8 @@ Partial Public Class frmMain
                 Registered = InitializeRemoteChannel()
             End If
         Catch ex As Exception
-
+            MsgBox(ex.ToString)
+            If Not (EvLogger Is Nothing) Then EvLogger.LogEvent(clsQUAVOVEXEventLogger.LogType.Error, clsQUAVOVEXEventLogger.LogTargets.Default, ex.Message & ex.StackTrace)
         End Try
     End Sub
 

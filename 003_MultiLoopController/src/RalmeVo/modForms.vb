@@ -6,18 +6,18 @@ Module modForms
     '*************** Main System declarations ****************
 
     Public Structure SYSTEMTIME
-        Dim wYear As Integer
-        Dim wMonth As Integer
-        Dim wDayOfWeek As Integer
-        Dim wDay As Integer
-        Dim wHour As Integer
-        Dim wMinute As Integer
-        Dim wSecond As Integer
-        Dim wMilliseconds As Integer
+        Dim wYear As Short
+        Dim wMonth As Short
+        Dim wDayOfWeek As Short
+        Dim wDay As Short
+        Dim wHour As Short
+        Dim wMinute As Short
+        Dim wSecond As Short
+        Dim wMilliseconds As Short
     End Structure
 
     Private Declare Function SetSystemTime Lib "kernel32" _
-        (ByVal lpSystemTime As SYSTEMTIME) As Long
+        (ByRef lpSystemTime As SYSTEMTIME) As Long
 
     Declare Function GetPrivateProfileString Lib "kernel32" Alias _
        "GetPrivateProfileStringA" (ByVal lpApplicationName As _
@@ -40,7 +40,7 @@ Module modForms
         ByVal lpKeyName As String, ByVal lpString As String, _
         ByVal lpFileName As String) As Long
 
-    Declare Sub GetSystemTime Lib "kernel32" (ByVal lpSystemTime As _
+    Declare Sub GetSystemTime Lib "kernel32" (ByRef lpSystemTime As _
     SYSTEMTIME)
 
     Declare Function GetSystemTimeAdjustment Lib "kernel32" (ByVal _
@@ -296,6 +296,8 @@ Module modForms
                         ' 4) Change ID DConst
                         dDef = FermSettings(iLType).DGain
 
+                        ChangeDGain(iUnit, i, dDef)
+
                         ' 5) Change ID NormConst
                         dDef = FermSettings(iLType).NormConst
 
@@ -404,6 +406,8 @@ Module modForms
 
                         ' 4) Change ID DConst
                         dDef = CellSettings(iLType).DGain
+
+                        ChangeDGain(iUnit, i, dDef)
 
                         ' 5) Change ID NormConst
                         dDef = CellSettings(iLType).NormConst
