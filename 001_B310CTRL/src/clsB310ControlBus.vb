@@ -40,11 +40,11 @@ Public Class clsB310ControlBus
     Private objController(NUM_CONTROLLERS - 1) As clsB310Controller
 
     Public Sub New(ByVal PortNumber As Integer, ByVal BaudRate As Integer)
-        Dim n_x As Integer
+        Dim i As Integer
         miPortNum = PortNumber
         miBaudRate = BaudRate
-        For n_x = 0 To NUM_CONTROLLERS - 1
-            objController(n_x) = New clsB310Controller(n_x, Me)
+        For i = 0 To NUM_CONTROLLERS - 1
+            objController(i) = New clsB310Controller(i, Me)
         Next
     End Sub
 
@@ -157,7 +157,7 @@ Public Class clsB310ControlBus
     Private Sub PollThread()
         Dim c As Integer
         Dim m As Integer
-        Dim n_x As Integer
+        Dim i As Integer
         Dim bActive As Boolean
         Dim oModule As clsB310HdwModule
         Dim sReply() As String
@@ -173,8 +173,8 @@ Public Class clsB310ControlBus
                         oModule.ReplyMissed()
                     Else
                         ReDim iCounts(sReply.Length - 6)
-                        For n_x = 0 To UBound(iCounts)
-                            iCounts(n_x) = CInt(sReply(n_x + 5))
+                        For i = 0 To UBound(iCounts)
+                            iCounts(i) = CInt(sReply(i + 5))
                         Next
                         oModule.ReplyReceived(CInt(sReply(3)), Single.Parse(sReply(4), Globalization.CultureInfo.InvariantCulture), iCounts)
                     End If
@@ -190,13 +190,13 @@ Public Class clsB310ControlBus
 
     Friend Function ReadConfig(ByVal Ctrl As Integer, ByVal BlockNum As Integer) As Byte()
         Dim sReply() As String = Exchange("C " & Ctrl & " " & BlockNum, "D")
-        Dim n_x As Integer
+        Dim i As Integer
         Dim Data() As Byte
         If sReply Is Nothing Then Return Nothing
         If sReply.Length < 4 Then Return New Byte() {}
         ReDim Data(sReply(3).Length \ 2 - 1)
-        For n_x = 0 To UBound(Data)
-            Data(n_x) = Convert.ToByte(sReply(3).Substring(n_x * 2, 2), 16)
+        For i = 0 To UBound(Data)
+            Data(i) = Convert.ToByte(sReply(3).Substring(i * 2, 2), 16)
         Next
         Return Data
     End Function
@@ -210,14 +210,14 @@ Public Class clsB310ControlBus
     ''' controllers. A second call does nothing.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim n_x As Integer
+        Dim i As Integer
         If mbDisposed Then Exit Sub
         mbDisposed = True
         mbStop = True
         If Not moPollThread Is Nothing Then moPollThread.Join()
         ClosePort()
-        For n_x = 0 To UBound(objController)
-            objController(n_x).Dispose()
+        For i = 0 To UBound(objController)
+            objController(i).Dispose()
         Next
     End Sub
 

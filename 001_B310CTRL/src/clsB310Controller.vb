@@ -412,7 +412,7 @@ Public Class clsB310Controller
     ' **************************************************************************************************
     Friend Sub New(ByVal ControlNum As Integer, ByVal CtrlBus As clsB310ControlBus)
 
-        Dim n_x As Integer
+        Dim i As Integer
 
         Try
 
@@ -445,26 +445,26 @@ Public Class clsB310Controller
             miTrendPer = 60         ' Default to one minute
 
             'Initialize the hardware objects for this controller
-            For n_x = 0 To 7
-                objHdwModule(n_x) = New clsB310HdwModule(n_x)
-                If objHdwModule(n_x) Is Nothing Then
+            For i = 0 To 7
+                objHdwModule(i) = New clsB310HdwModule(i)
+                If objHdwModule(i) Is Nothing Then
                     MsgBox("Error creating hardware module object.")
                 End If
-            Next 'n_x
+            Next 'i
 
             If miControlNumber < 4 Then
 
 
                 'Initialize the loop objects for this controller
-                For n_x = 0 To 31
-                    If objLoop(n_x) Is Nothing Then
-                        objLoop(n_x) = New clsB310Loop(n_x, Me)
-                        If objLoop(n_x) Is Nothing Then
+                For i = 0 To 31
+                    If objLoop(i) Is Nothing Then
+                        objLoop(i) = New clsB310Loop(i, Me)
+                        If objLoop(i) Is Nothing Then
                             MsgBox("Error creating loop object.")
                         End If
                     End If
 
-                Next 'n_x
+                Next 'i
                 miNumLoops = 32
                 mCtrlMutex = New Mutex
 
@@ -506,7 +506,7 @@ Public Class clsB310Controller
     End Sub
 
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-        Dim n_x As Integer
+        Dim i As Integer
 
         Try
             ' The timer stops first so no new pass can start. SetActive(False) then waits for a
@@ -519,19 +519,19 @@ Public Class clsB310Controller
             End If
 
             SetActive(False)
-            For n_x = 0 To 31
-                If Not (objLoop(n_x) Is Nothing) Then
-                    objLoop(n_x).Dispose()
-                    objLoop(n_x) = Nothing
+            For i = 0 To 31
+                If Not (objLoop(i) Is Nothing) Then
+                    objLoop(i).Dispose()
+                    objLoop(i) = Nothing
                 End If
-            Next 'n_x
+            Next 'i
 
-            For n_x = 0 To 7
-                If Not (objHdwModule(n_x) Is Nothing) Then
-                    objHdwModule(n_x).Dispose()
-                    objHdwModule(n_x) = Nothing
+            For i = 0 To 7
+                If Not (objHdwModule(i) Is Nothing) Then
+                    objHdwModule(i).Dispose()
+                    objHdwModule(i) = Nothing
                 End If
-            Next 'n_x
+            Next 'i
 
             If Not mCtrlMutex Is Nothing Then mCtrlMutex.Close()
             mCtrlMutex = Nothing
@@ -606,10 +606,10 @@ Public Class clsB310Controller
                 mCtrlMutex.WaitOne()
                 mCtrlMutex.ReleaseMutex()
                 'Loop through all Controls and set CV to 0.
-                Dim n_x As Integer
-                For n_x = 0 To 31
-                    objLoop(n_x).OverideCV(0)
-                Next 'n_x
+                Dim i As Integer
+                For i = 0 To 31
+                    objLoop(i).OverideCV(0)
+                Next 'i
             End If
 
         Catch ex As Exception
@@ -624,7 +624,7 @@ Public Class clsB310Controller
 
     Private Sub ControlTimer(ByVal State As Object)
         ' The pass count goes up on every tick, including paused ticks and overrun ticks.
-        Dim n_x As Integer
+        Dim i As Integer
         Dim buff() As Byte
 
         ' Increment the control pass count.
@@ -688,24 +688,24 @@ Public Class clsB310Controller
                     ' One Try covers all 32 loops, so an exception in one loop skips the remaining
                     ' loops for this pass. The gas outputs below are still sent with whatever
                     ' duties were set so far.
-                    For n_x = 0 To 31
-                        If objLoop(n_x).Active Then
+                    For i = 0 To 31
+                        If objLoop(i).Active Then
                             mbLoopActive = True        'Set the loop active flag so Gas Mix SPWM Initialization occurs
                             If Not Logger Is Nothing Then
-                                Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.INFO, clsQUAVOVEXEventLogger.LogTargets.FILE, "Running control function for loop " & n_x & ".")
+                                Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.INFO, clsQUAVOVEXEventLogger.LogTargets.FILE, "Running control function for loop " & i & ".")
                             End If
 
-                            objLoop(n_x).RunControl()
+                            objLoop(i).RunControl()
                             ' Gives up the rest of the time slice between loops.
                             Thread.Sleep(0)
                             If Not Logger Is Nothing Then
-                                Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.INFO, clsQUAVOVEXEventLogger.LogTargets.FILE, "Running control complete for lop " & n_x & ".")
+                                Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.INFO, clsQUAVOVEXEventLogger.LogTargets.FILE, "Running control complete for lop " & i & ".")
                             End If
                         End If
-                    Next 'n_x
+                    Next 'i
 
                 Catch e As Exception
-                    MsgBox("Error in RunControl for Loop " & n_x & " . " & e.ToString())
+                    MsgBox("Error in RunControl for Loop " & i & " . " & e.ToString())
                     If Not Logger Is Nothing Then
                         Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, e.ToString() & " " & e.StackTrace)
                     End If
@@ -838,22 +838,22 @@ Public Class clsB310Controller
     End Sub
 
     Friend Sub SetOvlTMFC(ByVal State As Boolean)
-        Dim n_x As Integer
+        Dim i As Integer
 
-        For n_x = 0 To 31
+        For i = 0 To 31
             ' Only the first loop named "OvlFlo" is switched. If no loop has that name, nothing
             ' changes.
-            If (objLoop(n_x).LpName = "OvlFlo") Then
+            If (objLoop(i).LpName = "OvlFlo") Then
 
                 If (State = True) Then
-                    objLoop(n_x).ControlMode = clsB310Loop.ContMode.CM_ON
+                    objLoop(i).ControlMode = clsB310Loop.ContMode.CM_ON
                 Else
-                    objLoop(n_x).ControlMode = clsB310Loop.ContMode.CM_OFF
+                    objLoop(i).ControlMode = clsB310Loop.ContMode.CM_OFF
                 End If
 
                 Exit For
             End If
-        Next 'n_x
+        Next 'i
 
     End Sub
 

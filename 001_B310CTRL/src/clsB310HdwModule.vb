@@ -78,18 +78,18 @@ Public Class clsB310HdwModule
     End Property
 
     Public Sub New(ByVal Index As Integer)
-        Dim n_x As Integer
+        Dim i As Integer
         miIndex = Index
         If Index = 0 Then
             ReDim mOutputs(9)
         Else
             ReDim mOutputs(7)
         End If
-        For n_x = 0 To UBound(mInputs)
-            mInputs(n_x).LpAssgn = -1
+        For i = 0 To UBound(mInputs)
+            mInputs(i).LpAssgn = -1
         Next
-        For n_x = 0 To UBound(mOutputs)
-            mOutputs(n_x).LpAssgn = -1
+        For i = 0 To UBound(mOutputs)
+            mOutputs(i).LpAssgn = -1
         Next
     End Sub
 
@@ -194,23 +194,23 @@ Public Class clsB310HdwModule
     ''' The output part of a poll request: per pin "type:value:period", separated by spaces.
     ''' </summary>
     Friend Function OutputImage() As String
-        Dim n_x As Integer
+        Dim i As Integer
         Dim sImage As String = ""
         SyncLock moLock
-            For n_x = 0 To UBound(mOutputs)
-                sImage = sImage & " " & CInt(mOutputs(n_x).OutType) & ":" & mOutputs(n_x).Value.ToString(Globalization.CultureInfo.InvariantCulture) & ":" & mOutputs(n_x).Period
+            For i = 0 To UBound(mOutputs)
+                sImage = sImage & " " & CInt(mOutputs(i).OutType) & ":" & mOutputs(i).Value.ToString(Globalization.CultureInfo.InvariantCulture) & ":" & mOutputs(i).Period
             Next
         End SyncLock
         Return sImage
     End Function
 
     Friend Sub ReplyReceived(ByVal ModID As Integer, ByVal FWRev As Single, ByVal Counts() As Integer)
-        Dim n_x As Integer
+        Dim i As Integer
         SyncLock moLock
             miModID = ModID
             mfFWRev = FWRev
-            For n_x = 0 To Math.Min(UBound(Counts), UBound(mInputs))
-                mInputs(n_x).RawCount = Counts(n_x)
+            For i = 0 To Math.Min(UBound(Counts), UBound(mInputs))
+                mInputs(i).RawCount = Counts(i)
             Next
             miMissed = 0
             mbActive = True

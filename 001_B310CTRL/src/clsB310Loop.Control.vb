@@ -224,10 +224,10 @@ Partial Public Class clsB310Loop
     ''' The number of the controller's analog loops on TMFC inputs: module 5, devices 4 to 7.
     ''' </summary>
     Private Function GetNumTMFCs() As Integer
-        Dim n_x As Integer
+        Dim i As Integer
         Dim oLoop As clsB310Loop
-        For n_x = 0 To 31
-            oLoop = moController.Loops(n_x)
+        For i = 0 To 31
+            oLoop = moController.Loops(i)
             If Not oLoop Is Nothing AndAlso oLoop.LoopType = LpType.LT_ANALOG And oLoop.InputModule = 5 And oLoop.InputDevice >= 4 And oLoop.InputDevice <= 7 Then
                 GetNumTMFCs = GetNumTMFCs + 1
             End If
