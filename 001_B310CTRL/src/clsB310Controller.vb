@@ -468,20 +468,17 @@ Public Class clsB310Controller
                 miNumLoops = 32
                 mCtrlMutex = New Mutex
 
-                Dim tc As New System.Threading.TimerCallback(AddressOf ControlTimer)
                 ' Due time and period are both Infinite, so no pass runs until SetActive(True)
                 ' starts the timer.
-                objControlTmr = New Timer(tc, moStateObj, Threading.Timeout.Infinite, Threading.Timeout.Infinite)
+                objControlTmr = New Timer(AddressOf ControlTimer, moStateObj, Threading.Timeout.Infinite, Threading.Timeout.Infinite)
                 ' moStateObj exists here because this branch uses the same below-4 test that
                 ' created it.
                 moStateObj.TmrRef = objControlTmr
 
                 ' Assign the local alarm hardware.
-                Dim eOType As clsB310Loop.OutType
                 ' AudibleAlarm drives pin 9 on module 0, so the pin must be assigned as SPWM
                 ' first. Any other returned type is reported.
-                eOType = objHdwModule(0).AssignOutputDevice(9, 32, "AlarmOut")
-                If eOType <> clsB310Loop.OutType.OT_SPWM Then
+                If objHdwModule(0).AssignOutputDevice(9, 32, "AlarmOut") <> clsB310Loop.OutType.OT_SPWM Then
                     MsgBox("Unable to assign alarm output device.")
                 End If
 

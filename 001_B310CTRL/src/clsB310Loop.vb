@@ -963,8 +963,6 @@ Partial Public Class clsB310Loop
         End Try
     End Sub
     Public Sub ReleaseInputDevice()
-        Dim ReturnCode As Boolean
-
         Try
             ' handle serial case
             If Me.meLpType = LpType.LT_SERIAL _
@@ -976,15 +974,13 @@ Partial Public Class clsB310Loop
                 Exit Sub
             End If
 
-            ReturnCode = Me.AssignInputDev(Me.miInpModule, Me.miInpDev, InType.IT_NONE)
+            Me.AssignInputDev(Me.miInpModule, Me.miInpDev, InType.IT_NONE)
         Catch ex As Exception
             MsgBox("Error: clsB310Loop.ReleaseInputDevice. " & ex.ToString)
             If (Not (Logger Is Nothing)) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, ex.ToString & " " & ex.StackTrace)
         End Try
     End Sub
     Public Sub ReleaseOutputDevA()
-        Dim ReturnCode As Boolean
-
         Try
             ' handle serial case
             If Me.meLpType = LpType.LT_SERIAL Then
@@ -996,27 +992,23 @@ Partial Public Class clsB310Loop
                 Exit Sub
             End If
 
-            ReturnCode = Me.AssignOutputDevA(Me.miOutAModule, Me.miOutADev, OutType.OT_NONE)
+            Me.AssignOutputDevA(Me.miOutAModule, Me.miOutADev, OutType.OT_NONE)
         Catch ex As Exception
             MsgBox("Error: clsB310Loop.ReleaseOutputDevA. " & ex.ToString)
             If (Not (Logger Is Nothing)) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, ex.ToString & " " & ex.StackTrace)
         End Try
     End Sub
     Public Sub ReleaseOutputDevB()
-        Dim ReturnCode As Boolean
-
         Try
-            ReturnCode = Me.AssignOutputDevB(Me.miOutBModule, Me.miOutBDev, OutType.OT_NONE)
+            Me.AssignOutputDevB(Me.miOutBModule, Me.miOutBDev, OutType.OT_NONE)
         Catch ex As Exception
             MsgBox("Error: clsB310Loop.ReleaseOutputDevB. " & ex.ToString)
             If (Not (Logger Is Nothing)) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, ex.ToString & " " & ex.StackTrace)
         End Try
     End Sub
     Public Sub ReleaseAuxOutDev()
-        Dim ReturnCode As Boolean
-
         Try
-            ReturnCode = Me.AssignAuxOutDev(Me.miAuxModule, Me.miAuxOutDev, OutType.OT_NONE)
+            Me.AssignAuxOutDev(Me.miAuxModule, Me.miAuxOutDev, OutType.OT_NONE)
         Catch ex As Exception
             MsgBox("Error: clsB310Loop.ReleaseAuxOutDev. " & ex.ToString)
             If (Not (Logger Is Nothing)) Then Logger.LogEvent(clsQUAVOVEXEventLogger.LogType.ERR, clsQUAVOVEXEventLogger.LogTargets.FILE, ex.ToString & " " & ex.StackTrace)
@@ -1232,7 +1224,7 @@ Partial Public Class clsB310Loop
                 ' This loop's input device picks the gas, and the first matching branch wins. If
                 ' none matches, setpoint and output stay unchanged. Example: 32.5 % of a total of
                 ' 2 is 0.65, and with OnModeScale 1 the output is 65 %.
-                mfSetPt = CSng(fO2Flow / CSng(100) * moController.MixTotalFlow)
+                mfSetPt = CSng(fO2Flow / 100 * moController.MixTotalFlow)
                 If mfSetPt > mfOnMdScale Then
                     mfSetPt = mfOnMdScale
                 End If
@@ -1241,14 +1233,14 @@ Partial Public Class clsB310Loop
                            iNumTMFCs = 2 And miInpDev = 4 And iGasMixMode = 3) And bN2Loop Then
                 ' Device 6 is N2 except in mode 1 with three TMFCs, where GetMixLoopGas maps it to
                 ' CO2, so mode 1 is excluded. With two TMFCs in mode 3, N2 sits on device 4.
-                mfSetPt = CSng(fN2Flow / CSng(100) * moController.MixTotalFlow)
+                mfSetPt = CSng(fN2Flow / 100 * moController.MixTotalFlow)
                 If mfSetPt > mfOnMdScale Then
                     mfSetPt = mfOnMdScale
                 End If
                 mfOutPcnt = CSng((mfSetPt / mfOnMdScale) * 100.0)
             ElseIf miInpDev = 4 And iGasMixMode <> 3 And bAirLoop Then
                 ' In mode 3, device 4 is N2, not air, so mode 3 is excluded here.
-                mfSetPt = CSng(fAIRFlow / CSng(100) * moController.MixTotalFlow)
+                mfSetPt = CSng(fAIRFlow / 100 * moController.MixTotalFlow)
                 If mfSetPt > mfOnMdScale Then
                     mfSetPt = mfOnMdScale
                 End If
@@ -1257,7 +1249,7 @@ Partial Public Class clsB310Loop
                            (miInpDev = 7 And (iGasMixMode = 1 Or iGasMixMode = 5))) And bCO2Loop Then
                 ' The CO2 devices match GetMixLoopGas: device 6 in mode 1 with three TMFCs, device
                 ' 7 in modes 1 and 5.
-                mfSetPt = CSng(fCO2Flow / CSng(100) * moController.MixTotalFlow)
+                mfSetPt = CSng(fCO2Flow / 100 * moController.MixTotalFlow)
                 If mfSetPt > mfOnMdScale Then
                     mfSetPt = mfOnMdScale
                 End If
