@@ -5,7 +5,7 @@
 ' Raw input counts come from a text file re-read on every poll, lines "COMn module device count";
 ' the latest output image per pin goes to another text file, lines "COMn module pin type value
 ' period". The message format is the one described at the top of
-' 001_B310CTRL/src/clsB310ControlBus.vb.
+' B310CTRL/src/clsB310ControlBus.vb.
 '   usage: B310Sim.exe [--in INPUTFILE] [--out OUTPUTFILE] PORT [PORT ...]
 '   (defaults b310sim_inputs.txt and b310sim_outputs.txt in the working folder)
 Option Strict Off
