@@ -9,88 +9,57 @@ Partial Module Module1
     ''' </summary>
     Public Sub CreateNewLoop(ByVal iUnit As Integer, ByVal iLoop As Integer)
 
-        Dim sLoopName As String
-        Dim bActive As Integer
-        Dim i0 As Integer
-        Dim i100 As Integer
-        Dim i1000 As Integer
-        Dim i1 As Integer
-        Dim iNeg1 As Integer
-        Dim iNeg5000 As Integer
-        Dim iOne As Integer
-        Dim i255 As Integer
-        Dim i8 As Integer
-        Dim i5000 As Integer
-
         Try
-            i0 = 0
-            i100 = 100
-            i1000 = 1000
-            iOne = 1
-            i255 = 255
-            i8 = 8
-            i1 = 1
-            iNeg1 = -1
-            iNeg5000 = -5000
-            i5000 = 5000
-            bActive = 1
-
-            i255 = 255
-            iNeg1 = -1
-            i1 = 1
-            bActive = 1
-            sLoopName = "None"
-
-            ChangeAlarmABSAudible(iUnit, iLoop, i0)
-            ChangeAlarmABSEnable(iUnit, iLoop, i0)
-            ChangeAlarmABSLowLimit(iUnit, iLoop, i0)
-            ChangeAlarmABSHighLimit(iUnit, iLoop, i100)
-            ChangeAlarmDEVAudible(iUnit, iLoop, i0)
-            ChangeAlarmDEVEnable(iUnit, iLoop, i0)
-            ChangeAlarmDEVLowLimit(iUnit, iLoop, i0)
-            ChangeAlarmDEVHighLimit(iUnit, iLoop, i100)
-            ChangeCascFrom(iUnit, iLoop, iNeg1)
-            ChangeCascGain(iUnit, iLoop, i0)
-            ChangeCascLinear(iUnit, iLoop, i0)
-            ChangeCascMaxSet(iUnit, iLoop, i100)
-            ChangeCascMinSet(iUnit, iLoop, i0)
-            ChangeCascOffset(iUnit, iLoop, i0)
-            ChangeCO2Multiplier(iUnit, iLoop, i100)
-            ChangeControlMode(iUnit, iLoop, i0)
-            ChangeDeadBand(iUnit, iLoop, i0)
-            ChangeDecimalPlaces(iUnit, iLoop, i1)
-            ChangeDspHighLimit(iUnit, iLoop, i100)
-            ChangeDspLowLimit(iUnit, iLoop, i0)
+            ChangeAlarmABSAudible(iUnit, iLoop, 0)
+            ChangeAlarmABSEnable(iUnit, iLoop, 0)
+            ChangeAlarmABSLowLimit(iUnit, iLoop, 0)
+            ChangeAlarmABSHighLimit(iUnit, iLoop, 100)
+            ChangeAlarmDEVAudible(iUnit, iLoop, 0)
+            ChangeAlarmDEVEnable(iUnit, iLoop, 0)
+            ChangeAlarmDEVLowLimit(iUnit, iLoop, 0)
+            ChangeAlarmDEVHighLimit(iUnit, iLoop, 100)
+            ChangeCascFrom(iUnit, iLoop, -1)
+            ChangeCascGain(iUnit, iLoop, 0)
+            ChangeCascLinear(iUnit, iLoop, 0)
+            ChangeCascMaxSet(iUnit, iLoop, 100)
+            ChangeCascMinSet(iUnit, iLoop, 0)
+            ChangeCascOffset(iUnit, iLoop, 0)
+            ChangeCO2Multiplier(iUnit, iLoop, 100)
+            ChangeControlMode(iUnit, iLoop, 0)
+            ChangeDeadBand(iUnit, iLoop, 0)
+            ChangeDecimalPlaces(iUnit, iLoop, 1)
+            ChangeDspHighLimit(iUnit, iLoop, 100)
+            ChangeDspLowLimit(iUnit, iLoop, 0)
             ' The gas mix period belongs to the whole unit, so creating any loop resets it to 5000
             ' for every loop of iUnit. ChangeGasMixPeriod sets the controller only when hardware
             ' is present and saves nothing.
-            ChangeGasMixPeriod(iUnit, i5000)
-            ChangeIGain(iUnit, iLoop, iOne)
-            ChangePGain(iUnit, iLoop, iOne)
-            ChangeLoopInputType(iUnit, iLoop, CStr(i0), False)
-            ChangeLoopOutputAction(iUnit, iLoop, CStr(i0))
-            ChangeLoopOutputType(iUnit, iLoop, 0, CStr(i0), False)
-            ChangeLoopOutputType(iUnit, iLoop, 1, CStr(i0), False)
-            ChangeLoopOutputDevice(iUnit, iLoop, 0, CStr(i0))
-            ChangeLoopOutputDevice(iUnit, iLoop, 1, CStr(i0))
-            ChangeLoopOutputModule(iUnit, iLoop, 0, CStr(i0))
-            ChangeLoopOutputModule(iUnit, iLoop, 1, CStr(i0))
-            ChangeLoopType(iUnit, iLoop, CStr(i255), False)
-            ChangeLpEnableCalibration(iUnit, iLoop, i0)
-            ChangemAmp0To20(iUnit, iLoop, i0)
-            ChangeNormConst(iUnit, iLoop, i100)
-            ChangePrimary(iUnit, iLoop, i0)
-            ChangePWMPeriod(iUnit, iLoop, i5000)
-            ChangeSetHighLimit(iUnit, iLoop, i100)
-            ChangeSetLowLimit(iUnit, iLoop, i0)
-            ChangeSetPoint(iUnit, iLoop, i0)
-            ChangeLoopName(iUnit, iLoop, sLoopName, False)
-            ChangeLoopUnits(iUnit, iLoop, sLoopName)
+            ChangeGasMixPeriod(iUnit, 5000)
+            ChangeIGain(iUnit, iLoop, 1)
+            ChangePGain(iUnit, iLoop, 1)
+            ChangeLoopInputType(iUnit, iLoop, "0", False)
+            ChangeLoopOutputAction(iUnit, iLoop, "0")
+            ChangeLoopOutputType(iUnit, iLoop, 0, "0", False)
+            ChangeLoopOutputType(iUnit, iLoop, 1, "0", False)
+            ChangeLoopOutputDevice(iUnit, iLoop, 0, "0")
+            ChangeLoopOutputDevice(iUnit, iLoop, 1, "0")
+            ChangeLoopOutputModule(iUnit, iLoop, 0, "0")
+            ChangeLoopOutputModule(iUnit, iLoop, 1, "0")
+            ChangeLoopType(iUnit, iLoop, "255", False)
+            ChangeLpEnableCalibration(iUnit, iLoop, 0)
+            ChangemAmp0To20(iUnit, iLoop, 0)
+            ChangeNormConst(iUnit, iLoop, 100)
+            ChangePrimary(iUnit, iLoop, 0)
+            ChangePWMPeriod(iUnit, iLoop, 5000)
+            ChangeSetHighLimit(iUnit, iLoop, 100)
+            ChangeSetLowLimit(iUnit, iLoop, 0)
+            ChangeSetPoint(iUnit, iLoop, 0)
+            ChangeLoopName(iUnit, iLoop, "None", False)
+            ChangeLoopUnits(iUnit, iLoop, "None")
             ' Active is set last and with Flush True, so this call marks the loop active only
             ' after every earlier default has been applied. An exception that reaches this Try
             ' skips the remaining steps and leaves the loop partly set, without this call marking
             ' it active.
-            ChangeLoopActive(iUnit, iLoop, bActive, True)
+            ChangeLoopActive(iUnit, iLoop, 1, True)
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & vbCrLf & ex.StackTrace, MsgBoxStyle.Critical, "ERROR:Module1-CreateNewLoop")
@@ -149,7 +118,6 @@ Partial Module Module1
     Public Sub ChangeCO2Multiplier(ByVal iUnit As Integer, ByVal iLoop As Integer, ByVal fValue As Double)
         Dim sData As String
         Dim sSection As String
-        Const iCarbonDioxide As Integer = 255
 
         sSection = "OutputMult"
         Try

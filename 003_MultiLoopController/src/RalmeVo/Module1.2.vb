@@ -16,7 +16,7 @@ Partial Module Module1
    ''' </summary>
    Sub LoadConfigFile(ByVal sFile As String, ByVal iUnit As Integer, ByVal Prog As ProgressBar)
       Try
-         Dim sSection, sNextSection As String
+         Dim sNextSection As String
          Dim lStart, lEnd As Integer
          Dim sInfo, sSubString As String
          Dim sSearchString As Object

@@ -19,7 +19,6 @@ Partial Module Module1
         'PURPOSE: Save the current System Configuration
         '         to a file
 
-        Dim fp As Long
 
         Try
             ' This block only warns. The check in the next block is what stops the save.

@@ -11,7 +11,7 @@ Partial Module Module1
 
     Function FormatDecimal(ByVal iunt As Integer, ByVal ilp As Integer, ByVal Num As Single) As String
         Dim bOptimize As Boolean
-        Dim sFormat, sResult As String
+        Dim sResult As String
 
         sResult = ""
         bOptimize = False
@@ -48,8 +48,6 @@ Partial Module Module1
 
     Function SaveIniFile(ByVal sFile As String, ByVal SValue As String) As String
         Dim sLFile As String = ""
-        Dim sValidDir() As String
-        Dim lPtr, lLen, lLngDir As Integer
 
         Try
             ' This warning does not abort. The write below still runs for a name Dir does not
@@ -221,9 +219,7 @@ Partial Module Module1
         Dim lpDefault As String = ""
         Dim Afile As String = ""
         Dim Dfile As String = ""
-        Dim EscanNum As String
         Dim templen As Integer
-        Dim zz As String
 
         Try
             Dfile = WRITEDRIVE & "Active\NBSCTL.CFG"
@@ -283,11 +279,9 @@ Partial Module Module1
         Dim lpDefault As String = ""
         Dim Afile As String = ""
         Dim Dfile As String = ""
-        Dim EscanNum As String
         Dim templen As Integer
         Dim zz As String
         Dim k As Integer
-        Dim [sTop] As String
         Dim ssp As String
 
         Try
@@ -399,15 +393,12 @@ Partial Module Module1
 
     Sub SaveIniValue(ByVal Sitem As String, ByVal sNewValue As String)
         Dim sLFile As String = ""
-        Dim sValidDir() As String
         Dim x As String = ""
         Dim pPosition As Integer = 0
         Dim kPosition As String = ""
         Dim c As Integer = 0
         Dim xx As Object = ""
         Dim xlength As Integer = 0
-        Dim Slocal As String
-        Dim Sbackup As String
         Dim test As String = ""
         Dim flen As Integer = 0
         Dim y As String = ""
@@ -481,15 +472,12 @@ Partial Module Module1
     End Sub
     Sub SaveControlIniValue(ByVal Unit As Integer, ByVal Sitem As String, ByVal sNewValue As String)
         Dim sLFile As String = ""
-        Dim sValidDir() As String
         Dim x As String = ""
         Dim pPosition As Integer = 0
         Dim kPosition As String = ""
         Dim c As Integer = 0
         Dim xx As Object = ""
         Dim xlength As Integer = 0
-        Dim Slocal As String
-        Dim Sbackup As String
         Dim test As String = ""
         Dim flen As Integer = 0
         Dim y As String = ""
@@ -557,9 +545,7 @@ Partial Module Module1
         End Try
     End Sub
     Sub CreateNewINIFile(ByVal sFile As String)
-        Dim sValidDir() As String
         Dim sTopof As String = ""
-        Dim lPtr, lLen, lLngDir As Integer
         Dim cFile As String = ""
         Dim bFile As String = ""
         Dim aFile As String = ""

@@ -17,7 +17,6 @@ Partial Module Module1
         Dim iDevice As Integer
         Dim iModule As Integer
         Dim iType As Integer
-        Dim iPtr As Integer
         Dim iPtr2 As Integer
         Dim sFileName As String
 
@@ -429,7 +428,6 @@ Partial Module Module1
         Dim lEndV As Long
         Dim lEndLine As Long
         Dim sFileName As String
-        Dim sLoopLine As String
         Dim sHdr As String
         Dim sVHdr As String
         Dim saSplitStr(10) As String

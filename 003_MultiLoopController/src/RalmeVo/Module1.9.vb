@@ -183,7 +183,6 @@ Partial Module Module1
         Dim sSplit As String = "|"
         Dim sFileFullPath As String
         Dim iTemp, iNewIdx As Integer
-        Dim usM As String
         Dim tM As Date
         Dim tFile As StreamWriter
 

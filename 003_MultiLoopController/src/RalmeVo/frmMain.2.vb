@@ -382,7 +382,6 @@ Partial Public Class frmMain
 
         Dim LoopCount As Integer = 0
         Dim loopcnt As Integer = 0
-        Dim i As Integer
         Dim RowCount As Integer
 
 

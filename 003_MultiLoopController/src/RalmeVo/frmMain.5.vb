@@ -395,8 +395,6 @@ Partial Public Class frmMain
         Dim Res As MsgBoxResult
         Dim UnitNum As Integer
         Dim frmAdd As frmAddModule
-        Dim Port As String
-        Dim PortNum As Integer
         Dim i As Integer
         Dim UnitNames() As String = New String(7) {}
         Dim Ind As Integer
