@@ -684,7 +684,7 @@ Public Class frmAddLoop
 
         ' Case-insensitive check over slots 0-31 of this unit. The current slot is skipped, so a
         ' saved loop keeps its own name.
-        For I = 0 To 31
+        For I = 0 To TRACES_PER_UNIT - 1
             If UCase(goLoops(m_Unit, I).LpName) = UCase(txtLpName.Text) And Not m_Loop = I Then
                 MsgBox("The loop name entered already exists.", MsgBoxStyle.OkOnly, "Add Loop Error")
                 Exit Sub

@@ -105,7 +105,7 @@ Public Class frmGauge
         btnClose.Focus()
 
         'QUAVOVEX-1291 (outside loops 0 to 31 the format stays as it was)
-        Select Case If(mLpIndex >= 0 And mLpIndex < 32, goLoops(mUnit, mLpIndex).DecimalPlaces, -1)
+        Select Case If(mLpIndex >= 0 And mLpIndex < TRACES_PER_UNIT, goLoops(mUnit, mLpIndex).DecimalPlaces, -1)
             Case 0
                 strFormat = "F0"
             Case 1
@@ -126,7 +126,7 @@ Public Class frmGauge
         txtSPLow.BackColor = Color.White
         cmbMode.BackColor = Color.White
 
-        If mLpIndex >= 0 And mLpIndex < 32 Then
+        If mLpIndex >= 0 And mLpIndex < TRACES_PER_UNIT Then
             mLpType = goLoops(mUnit, mLpIndex).LoopType
             mInpType = goLoops(mUnit, mLpIndex).InputType
             mOutAType = goLoops(mUnit, mLpIndex).OutputTypeA
@@ -173,7 +173,7 @@ Public Class frmGauge
 
         Try
             ' Any exception below ends this refresh silently, and the next tick tries again.
-            If mLpIndex < 0 Or mLpIndex > 31 Then Exit Sub
+            If mLpIndex < 0 Or mLpIndex > TRACES_PER_UNIT - 1 Then Exit Sub
 
             mUpdateFlag = True
 

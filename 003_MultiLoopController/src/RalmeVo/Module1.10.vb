@@ -128,7 +128,7 @@ Partial Module Module1
         Try
             For iUnit = 0 To 3
                 If Not Globals.objController(iUnit) Is Nothing Then
-                    For iLoop = 0 To 31
+                    For iLoop = 0 To TRACES_PER_UNIT - 1
                         oLoop = Globals.goLoops(iUnit, iLoop)
                         If oLoop Is Nothing OrElse Not oLoop.Active Then
                             Globals.gAlmActive(iUnit, iLoop) = New AlarmStatus
@@ -184,7 +184,7 @@ Partial Module Module1
         Try
             sDelim = "|"
             sMask = Globals.gAlmShut(iUnit, iLoop)
-            For i = 0 To 31
+            For i = 0 To TRACES_PER_UNIT - 1
                 Globals.gShutMask(iUnit, iLoop, i) = False
             Next
             ' "255" means no loops are listed, so the cleared mask stands.
@@ -226,7 +226,7 @@ Partial Module Module1
         If Not Globals.goLoops(iUnit, iLoop).Active Then
             Return
         End If
-        For i = 0 To 31
+        For i = 0 To TRACES_PER_UNIT - 1
             bAlarm = Globals.gAlmActive(iUnit, i).ABSHigh Or Globals.gAlmActive(iUnit, i).ABSLow Or Globals.gAlmActive(iUnit, i).DEVHigh Or Globals.gAlmActive(iUnit, i).DEVLow
             ' A loop is shut down when any source loop that lists it in its shutdown mask has an
             ' absolute or deviation alarm active. Communication alarms take no part.
@@ -540,7 +540,7 @@ Partial Module Module1
         Dim iUnit As Integer
         For iUnit = 0 To 3
             Dim iLoop As Integer
-            For iLoop = 0 To 31
+            For iLoop = 0 To TRACES_PER_UNIT - 1
                 lType = Globals.goLoops(iUnit, iLoop).LoopType
                 ' Only DO and pH loops, main or auxiliary, that are in Auto are switched to mode
                 ' 0. Other modes are left as they are.

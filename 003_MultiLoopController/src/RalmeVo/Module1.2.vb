@@ -44,7 +44,7 @@ Partial Module Module1
                Return
             End If
 
-            For lActiveCount = 0 To 31
+            For lActiveCount = 0 To TRACES_PER_UNIT - 1
                goLoops(iUnit, lActiveCount).LoopType = clsB310Loop.LpType.LT_NONE
             Next lActiveCount
 
@@ -83,7 +83,7 @@ Partial Module Module1
             sTempString = GetString(sSectionData, "Language")
 
 
-            For lCount = 0 To 31
+            For lCount = 0 To TRACES_PER_UNIT - 1
                ' Every loop steps the bar once here and active loops step it again further down. A
                ' full load therefore takes 32 steps plus one for each active loop.
                Prog.PerformStep()
@@ -107,7 +107,7 @@ Partial Module Module1
                ' For loop index 31 the next marker is "[END]" rather than "[Loop33]". For example,
                ' index 7 looks for "[Loop08]" and ends at "[Loop09]", and index 8 looks for
                ' "[Loop09]" and ends at "[Loop10]".
-               If lActiveCount > 31 Then
+               If lActiveCount > TRACES_PER_UNIT - 1 Then
                   sNextSection = "[END]"
                ElseIf lActiveCount > 8 Then
                   sNextSection = "[Loop" & CStr(lActiveCount + 1) & "]"

@@ -377,7 +377,7 @@ Partial Module Module1
             ' included, and the single save at the end is skipped. These writes happen even
             ' without hardware.
             If (goLoops(iUnit, iLoop).LoopType = clsB310Loop.LpType.LT_GAS) Then
-                For I = 0 To 31
+                For I = 0 To TRACES_PER_UNIT - 1
                     If (goLoops(iUnit, I).LoopType = clsB310Loop.LpType.LT_GAS) Then
                         goLoops(iUnit, I).PWMPeriod = CInt(fValue)
                         SaveDBValue(iUnit, I, sCaption, CStr(fValue), True)
@@ -388,7 +388,7 @@ Partial Module Module1
             End If
 
             If (goLoops(iUnit, iLoop).LoopType = clsB310Loop.LpType.LT_GASOVLY) Then
-                For I = 0 To 31
+                For I = 0 To TRACES_PER_UNIT - 1
                     If (goLoops(iUnit, I).LoopType = clsB310Loop.LpType.LT_GASOVLY) Then
                         goLoops(iUnit, I).PWMPeriod = CInt(fValue)
                         SaveDBValue(iUnit, I, sCaption, CStr(fValue), True)

@@ -469,7 +469,7 @@ Partial Module Module1
         Try
             'set all values 
             i = 0
-            For i = 0 To 31
+            For i = 0 To TRACES_PER_UNIT - 1
                 gAlmActive(iunit, i).ABSHigh = False
                 gAlmActive(iunit, i).ABSLow = False
                 gAlmActive(iunit, i).DEVHigh = False
@@ -615,7 +615,7 @@ Partial Module Module1
         Try
 
             For ic = 0 To 3
-                For lp = 0 To 31
+                For lp = 0 To TRACES_PER_UNIT - 1
                     gLoopFormat(ic, lp) = 1
                 Next
             Next

@@ -91,7 +91,7 @@ Partial Module Module1
         Try
             pCount = 0
             ' Scroll through loops
-            For i = 0 To 31
+            For i = 0 To TRACES_PER_UNIT - 1
                 'Determine if loop i is active
                 If bHasHdw Then bLoopActive = goLoops(iUnit, i).Active Else bLoopActive = False
                 'if loop is "active", increment count

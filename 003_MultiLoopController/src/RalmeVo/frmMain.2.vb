@@ -94,7 +94,7 @@ Partial Public Class frmMain
             ' Every loop that is not already Off is switched off through SaveDBValue before the
             ' controllers and buses are released below.
             For ctrlnum = 0 To 7
-                For lpnum = 0 To 31
+                For lpnum = 0 To TRACES_PER_UNIT - 1
                     If goLoops(ctrlnum, lpnum) IsNot Nothing Then
                         If goLoops(ctrlnum, lpnum).ControlMode <> B310CTRL.clsB310Loop.ContMode.CM_OFF Then
                             SaveDBValue(ctrlnum, lpnum, "ControlMode", ContMode.CM_OFF, True)
@@ -263,7 +263,7 @@ Partial Public Class frmMain
                 unitcnt = 0
                 Do While unitcnt < 4
                     loopcnt = 0
-                    Do While loopcnt < 32
+                    Do While loopcnt < TRACES_PER_UNIT
                         If gAlmActive(unitcnt, loopcnt).AudAlarm Then
                             Try
                                 ' A volume of -1 is 0xFFFFFFFF, which is full volume on both left
@@ -306,9 +306,9 @@ Partial Public Class frmMain
                 ' tick.
                 Do While almcnt < 4 And msg = ""
                     loopcnt = LastAlmLoop
-                    For i = 0 To 31
+                    For i = 0 To TRACES_PER_UNIT - 1
                         loopcnt = loopcnt + 1
-                        If loopcnt > 31 Then
+                        If loopcnt > TRACES_PER_UNIT - 1 Then
                             loopcnt = 0
                             unitcnt = unitcnt + 1
                             If unitcnt > 3 Then unitcnt = unitcnt - 4
@@ -386,7 +386,7 @@ Partial Public Class frmMain
 
 
         'get the number of active grid rows
-        Do While loopcnt <= 31
+        Do While loopcnt <= TRACES_PER_UNIT - 1
             If goLoops(UnitNum, loopcnt).Active Then
                 LoopCount = LoopCount + 1
             End If

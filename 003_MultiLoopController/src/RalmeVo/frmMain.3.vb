@@ -9,7 +9,7 @@ Partial Public Class frmMain
             'Return the lowest loop index with LpName = "None" and Active=False
 
             Dim i As Integer
-            For i = 0 To 31
+            For i = 0 To TRACES_PER_UNIT - 1
                 ' A slot counts as free only when it is both inactive and still named "None".
                 ' Returns -1 when all 32 are taken.
                 If goLoops(iUnit, i).Active = False And goLoops(iUnit, i).LpName = "None" Then
@@ -30,7 +30,7 @@ Partial Public Class frmMain
         Try
 
             Dim i As Integer
-            For i = 0 To 31
+            For i = 0 To TRACES_PER_UNIT - 1
                 ' The first match wins, so with duplicate names the lowest index is returned. -1
                 ' means no loop has that name.
                 If goLoops(iUnit, i).LpName = name Then
@@ -222,7 +222,7 @@ Partial Public Class frmMain
             ' ones are skipped inside AddLoopOPCItems.
             If Not objController(i) Is Nothing Then
                 Dim ii As Integer
-                For ii = 0 To 31
+                For ii = 0 To TRACES_PER_UNIT - 1
                     AddLoopOPCItems(i, ii)
                 Next
             End If
@@ -452,7 +452,7 @@ Partial Public Class frmMain
             If sLoopName <> "" Then
                 Dim LpIndex As Integer
                 LpIndex = GetLpIndexFromName(sLoopName, 0)
-                If LpIndex < 0 Or LpIndex > 31 Then Exit Sub
+                If LpIndex < 0 Or LpIndex > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 objGauge = New frmGauge
                 objGauge.UnitNum = 0
@@ -467,7 +467,7 @@ Partial Public Class frmMain
                 'Add a new loop to the end of the list...
                 Dim LpIndex As Integer
                 LpIndex = GetLowestUnusedLoop(0)
-                If LpIndex < 0 Or LpIndex > 31 Then Exit Sub
+                If LpIndex < 0 Or LpIndex > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 objAddLoop = New frmAddLoop
                 objAddLoop.UnitNum = 0

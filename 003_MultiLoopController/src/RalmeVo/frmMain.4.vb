@@ -24,7 +24,7 @@ Partial Public Class frmMain
                 lpNum = GetLpIndexFromName(lpName, 1)
                 ' Loop indexes run from 0 to 31. Any result outside that range exits before a form
                 ' is built.
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 frmGauge = New frmGauge
                 frmGauge.UnitNum = 1
@@ -39,7 +39,7 @@ Partial Public Class frmMain
             Else
                 'Add a new loop.
                 lpNum = GetLowestUnusedLoop(1)
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 'Start the Add Loop form.
                 frmAddLp = New frmAddLoop
@@ -84,7 +84,7 @@ Partial Public Class frmMain
             If lpName <> "" Then
                 'Select the gauge view.
                 lpNum = GetLpIndexFromName(lpName, 2)
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 frmGauge = New frmGauge
                 frmGauge.UnitNum = 2
@@ -97,7 +97,7 @@ Partial Public Class frmMain
             Else
                 'Add a new loop.
                 lpNum = GetLowestUnusedLoop(2)
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 'Start the Add Loop form.
                 frmAddLp = New frmAddLoop
@@ -136,7 +136,7 @@ Partial Public Class frmMain
             If lpName <> "" Then
                 'Select the gauge view.
                 lpNum = GetLpIndexFromName(lpName, 3)
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 frmGauge = New frmGauge
                 frmGauge.UnitNum = 3
@@ -149,7 +149,7 @@ Partial Public Class frmMain
             Else
                 'Add a new loop.
                 lpNum = GetLowestUnusedLoop(3)
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 'Start the Add Loop form.
                 frmAddLp = New frmAddLoop
@@ -265,7 +265,7 @@ Partial Public Class frmMain
             If lpName <> "" Then
                 'Select the gauge view.
                 lpNum = GetLpIndexFromName(lpName, 4)
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 frmGauge = New frmGauge
                 frmGauge.UnitNum = 4
@@ -278,7 +278,7 @@ Partial Public Class frmMain
             Else
                 'Add a new loop.
                 lpNum = GetLowestUnusedLoop(4)
-                If lpNum < 0 Or lpNum > 31 Then Exit Sub
+                If lpNum < 0 Or lpNum > TRACES_PER_UNIT - 1 Then Exit Sub
 
                 'Start the Add Loop form.
                 frmAddLp = New frmAddLoop

@@ -25,7 +25,7 @@ Partial Public Class frmMain
                 LpIdx = GetLpIndexFromName(LpName, 5)
                 ' Each unit holds 32 loops (0 to 31). A negative result means the name was not
                 ' found and the click is ignored.
-                If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
+                If LpIdx < 0 Or LpIdx > TRACES_PER_UNIT - 1 Then Exit Sub
                 frmSing = New MultiLoopController.frmGauge 'instantiates the next form
                 frmSing.UnitNum = 5
                 frmSing.LpIndex = LpIdx
@@ -39,7 +39,7 @@ Partial Public Class frmMain
                 ' A result outside 0 to 31 means the unit has no free loop, and the click is
                 ' ignored.
                 LpIdx = GetLowestUnusedLoop(5)
-                If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
+                If LpIdx < 0 Or LpIdx > TRACES_PER_UNIT - 1 Then Exit Sub
                 frmAdd = New frmAddLoop
                 frmAdd.UnitNum = 5
                 frmAdd.LoopNum = LpIdx
@@ -70,7 +70,7 @@ Partial Public Class frmMain
             LpName = CStr(grdData7.Rows(RowNum).Cells("U7LpName").Value)
             If LpName <> "" Then
                 LpIdx = GetLpIndexFromName(LpName, 6)
-                If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
+                If LpIdx < 0 Or LpIdx > TRACES_PER_UNIT - 1 Then Exit Sub
                 frmSing = New MultiLoopController.frmGauge 'instantiates the next form
                 frmSing.UnitNum = 6
                 frmSing.LpIndex = LpIdx
@@ -80,7 +80,7 @@ Partial Public Class frmMain
                 Timer1.Enabled = True
             Else
                 LpIdx = GetLowestUnusedLoop(6)
-                If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
+                If LpIdx < 0 Or LpIdx > TRACES_PER_UNIT - 1 Then Exit Sub
                 frmAdd = New frmAddLoop
                 frmAdd.UnitNum = 6
                 frmAdd.LoopNum = LpIdx
@@ -108,7 +108,7 @@ Partial Public Class frmMain
             LpName = CStr(grdData8.Rows(RowNum).Cells("U8LpName").Value)
             If LpName <> "" Then
                 LpIdx = GetLpIndexFromName(LpName, 7)
-                If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
+                If LpIdx < 0 Or LpIdx > TRACES_PER_UNIT - 1 Then Exit Sub
                 frmSing = New MultiLoopController.frmGauge 'instantiates the next form
                 frmSing.UnitNum = 7
                 frmSing.LpIndex = LpIdx
@@ -118,7 +118,7 @@ Partial Public Class frmMain
                 Timer1.Enabled = True
             Else
                 LpIdx = GetLowestUnusedLoop(7)
-                If LpIdx < 0 Or LpIdx > 31 Then Exit Sub
+                If LpIdx < 0 Or LpIdx > TRACES_PER_UNIT - 1 Then Exit Sub
                 frmAdd = New frmAddLoop
                 frmAdd.UnitNum = 7
                 frmAdd.LoopNum = LpIdx
@@ -294,7 +294,7 @@ Partial Public Class frmMain
                     UnitIni(NewIndex).UnitName = frmAdd.ModuleName
                     SaveControlIniValue(NewIndex, "UnitName", UnitIni(NewIndex).UnitName) 'updates the file and the DLL
                     ' All 32 loops start unconfigured: loop type -1 and name "None".
-                    For i = 0 To 31
+                    For i = 0 To TRACES_PER_UNIT - 1
                         goLoops(NewIndex, i) = objController(NewIndex).Loops(i)
                         goLoops(NewIndex, i).LoopType = -1
                         goLoops(NewIndex, i).LpName = "None"
@@ -364,7 +364,7 @@ Partial Public Class frmMain
             rs.SetValue(strVal, "none")
             rs.Close()
             CommPort(UnitNum) = "none"
-            For i = 0 To 31 'remove items from OPC
+            For i = 0 To TRACES_PER_UNIT - 1 'remove items from OPC
                 RemoveLoopOPCItems(UnitNum, i)
             Next i
             ' The controller reference is dropped before its bus is disposed.
@@ -451,13 +451,13 @@ Partial Public Class frmMain
                 Next i
                 ' The OPC items are removed under the old name and re-added after the rename is
                 ' saved.
-                For i = 0 To 31
+                For i = 0 To TRACES_PER_UNIT - 1
                     RemoveLoopOPCItems(UnitNum, i)
                 Next i
                 UnitIni(UnitNum).UnitName = frmAdd.ModuleName
                 tabDispUnits.SelectedTab.Text = UnitIni(UnitNum).UnitName
                 SaveControlIniValue(UnitNum, "UnitName", UnitIni(UnitNum).UnitName) 'updates the file and the DLL
-                For i = 0 To 31
+                For i = 0 To TRACES_PER_UNIT - 1
                     AddLoopOPCItems(UnitNum, i)
                 Next i
             End If
@@ -496,7 +496,7 @@ Partial Public Class frmMain
                 If cflag Then
                     ' Each loop is re-bound to the new controller, and its stored settings are
                     ' pushed to it by SendFileDBtoDLL.
-                    For i = 0 To 31
+                    For i = 0 To TRACES_PER_UNIT - 1
                         goLoops(UnitNum, i) = objController(UnitNum).Loops(i)
                         goLoops(UnitNum, i).LpName = "None"
                         Call SendFileDBtoDLL(UnitNum, i)

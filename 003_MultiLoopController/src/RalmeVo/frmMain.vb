@@ -249,17 +249,17 @@ Partial Public Class frmMain
                     ' there, so the settings below reach the loops.
                     If objController(MyUnitNum).Active Then bHasHdw = True
                     ' Each unit exposes 32 loops, indexed 0 to 31.
-                    For LoopNum As Integer = 0 To 31
+                    For LoopNum As Integer = 0 To TRACES_PER_UNIT - 1
                         goLoops(MyUnitNum, LoopNum) = objController(MyUnitNum).Loops(LoopNum)
                     Next
                     SendUnitIniToDLL(MyUnitNum)
-                    For LoopNum As Integer = 0 To 31
+                    For LoopNum As Integer = 0 To TRACES_PER_UNIT - 1
                         SendFileDBtoDLL(MyUnitNum, LoopNum)
                     Next
                 End If
                 ' Alarm shutdown state is set for all 8 units by 32 loops, whether or not the unit
                 ' has a bus. gAlmShut is set before BuildShutDnMask runs for the same slot.
-                For ShutNum As Integer = 0 To 31
+                For ShutNum As Integer = 0 To TRACES_PER_UNIT - 1
                     gAlmShut(MyUnitNum, ShutNum) = "255"
                     BuildShutDnMask(MyUnitNum, ShutNum)
                     gAlmResumeMode(MyUnitNum, ShutNum) = 0                      'load globals that need to be set when the application is launched

@@ -221,7 +221,7 @@ Module modForms
             If objController(iUnit).Active Then
                 ' Each unit has loops 0 to 31. Inactive loops keep their limits, gains and cascade
                 ' link.
-                For i = 0 To 31
+                For i = 0 To TRACES_PER_UNIT - 1
                     If goLoops(iUnit, i).Active Then
                         ' LoopType indexes FermSettings, which holds entries 0 to 10. A larger
                         ' type throws, the handler below catches it, and the remaining loops and
@@ -338,7 +338,7 @@ Module modForms
             Dim iLType As Integer = 255
 
             If objController(iUnit).Active Then
-                For i = 0 To 31
+                For i = 0 To TRACES_PER_UNIT - 1
                     If goLoops(iUnit, i).Active Then
                         ' Indexes CellSettings (0 to 10). An out-of-range type aborts the rest of
                         ' the conversion, as in ChangeToFerm.
