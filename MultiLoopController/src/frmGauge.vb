@@ -134,14 +134,14 @@ Public Class frmGauge
         Else
             ' Outside 0 to 31 the loop is treated as having input type 0, which hides the gains
             ' below.
-            mLpType = CType(-1, LpType)
-            mInpType = CType(0, InType)
-            mOutAType = CType(0, OutType)
-            mOutBType = CType(0, OutType)
+            mLpType = LpType.LT_NONE
+            mInpType = InType.IT_NONE
+            mOutAType = OutType.OT_NONE
+            mOutBType = OutType.OT_NONE
         End If
 
         ' Initialize Gain boxes
-        If mInpType = CType(0, InType) Then
+        If mInpType = InType.IT_NONE Then
             txtPGain.Visible = False
             txtIGain.Visible = False
             Label5.Visible = False
@@ -159,7 +159,7 @@ Public Class frmGauge
         ' against.
         cmbMode.Items.Clear()
         cmbMode.Items.Add("Off")
-        If mInpType <> CType(0, InType) Then cmbMode.Items.Add("Auto")
+        If mInpType <> InType.IT_NONE Then cmbMode.Items.Add("Auto")
         cmbMode.Items.Add("Manual")
 
         UpdateForm()
@@ -216,11 +216,11 @@ Public Class frmGauge
             If mDropDownFlag = False Then
                 ' Display control mode
                 nNewMode = goLoops(mUnit, mLpIndex).ControlMode
-                If nNewMode = CType(0, ContMode) Then
+                If nNewMode = ContMode.CM_OFF Then
                     cmbMode.SelectedItem = "Off"
-                ElseIf nNewMode = CType(1, ContMode) Then
+                ElseIf nNewMode = ContMode.CM_AUTO Then
                     cmbMode.SelectedItem = "Auto"
-                ElseIf nNewMode = CType(2, ContMode) Then
+                ElseIf nNewMode = ContMode.CM_MANUAL Then
                     cmbMode.SelectedItem = "Manual"
                 End If
             End If

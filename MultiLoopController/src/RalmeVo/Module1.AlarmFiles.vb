@@ -407,7 +407,7 @@ Partial Module Module1
         Dim tFile As StreamReader
         Dim sTemp, sFirst As String
         Dim iUsed As Integer = 0
-        Dim iIdx, iNewIdx As Integer
+        Dim iIdx As Integer
         Dim tAlarm As New AlarmStruct
 
         iIdx = 0
@@ -430,8 +430,7 @@ Partial Module Module1
                 sTemp = tFile.ReadLine
             Loop
             tFile.Close()
-            iNewIdx = iIdx + 1
-            Return iNewIdx
+            Return iIdx + 1
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & vbCrLf & ex.StackTrace, _
@@ -575,7 +574,6 @@ Partial Module Module1
     ''' </summary>
     Public Function GetNewHisAlarmIndex(ByVal sfile As String) As Integer
 
-        Dim iNewIndex As Integer = 0
         Dim tFile As StreamReader
         Dim sTemp, sFirst As String
         Dim iUsed As Integer = 0
@@ -601,8 +599,7 @@ Partial Module Module1
                 sTemp = tFile.ReadLine
             Loop
             tFile.Close()
-            iNewIndex = iIdx + 1
-            Return iNewIndex
+            Return iIdx + 1
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & vbCrLf & ex.StackTrace, _
