@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Threading
 Imports B310CTRL
 Imports MultiLoopController.RalmeVo
 Imports Xunit
@@ -114,6 +115,21 @@ Public Class ProgramStartTests
         Assert.Equal("", GetString(sText, "Units"))
         Assert.Equal("No match", GetString(sText, "Active"))
         Assert.Equal("No match", GetString("A=1" & vbCrLf & "B=2", "C"))
+    End Sub
+
+    ''' <summary>The splash as frmMain.New shows it; under Xvfb without a window manager no form is
+    ''' ever activated.</summary>
+    <Fact>
+    Public Sub SplashHidesAfterItsCountdownWithoutBeingActivated()
+        Dim splash As New MultiLoopController.frmSplash
+        splash.Show()
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do While splash.Visible AndAlso sw.ElapsedMilliseconds < 10000
+            System.Windows.Forms.Application.DoEvents()
+            Thread.Sleep(50)
+        Loop
+        Assert.False(splash.Visible)
+        splash.Dispose()
     End Sub
 
 End Class
