@@ -21,7 +21,7 @@ Module Program
         conn.RegsiterClient()
         Try
             Dim names() As String = conn.GetProviderItemNames().Split("|"c)
-            PrintItems(conn)
+            PrintItems(conn, names)
             If sArgs.Length >= 2 Then
                 Dim i As Integer = Array.IndexOf(names, sArgs(0))
                 If i < 0 Then
@@ -45,8 +45,7 @@ Module Program
         End Try
     End Sub
 
-    Private Sub PrintItems(ByVal conn As clsOPCConnection)
-        Dim names() As String = conn.GetProviderItemNames().Split("|"c)
+    Private Sub PrintItems(ByVal conn As clsOPCConnection, ByVal names() As String)
         Dim values() As String = conn.GetProviderItemValues().Split("|"c)
         Dim quality() As String = conn.GetProviderItemQuality().Split("|"c)
         Dim access() As String = conn.GetProviderItemAccess().Split("|"c)
